@@ -384,7 +384,7 @@ Optional ByVal EncloseInSingleQuotes As Boolean = False, Optional ByVal EscapeFo
     If _list Is Nothing Then Return ""
 
     Dim RES As String = ""
-    For Each Str In _list
+    For Each Str As Object In _list
       ' Nothing items are skipped entirely and leave no empty slot.
       If Not Str Is Nothing Then
         Dim ValueToAdd As String

@@ -650,7 +650,7 @@ Public Class DemoCreator
     Private Function AddItem(ByVal list As SPList, ByVal data As List(Of FieldValue)) As SPListItem
         Dim i As SPListItem = list.Items.Add
         For Each f As FieldValue In data
-            i(f.FieldName) = f.Value
+            i(f.FieldName) = f.Data
         Next
         i.Update()
         Return i
