@@ -4,6 +4,7 @@
 // written it, and written back by each Update/Add/Delete.
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading;
@@ -95,6 +96,41 @@ namespace Microsoft.SharePoint
             return child;
         }
 
+        /// <summary>The element standing where the given one stood, in the farm as now read; null when gone.
+        /// Each step down is matched by the first key attribute the element has, else by its position.</summary>
+        internal static XElement Resolve(XElement stale)
+        {
+            XElement root = Root;
+            if (stale.Document == root.Document)
+                return stale.Parent == null && stale != root ? null : stale;
+            var path = new Stack<XElement>();
+            XElement step = stale;
+            for (; step.Parent != null; step = step.Parent)
+                path.Push(step);
+            if (step.Name != root.Name || step.Document == null)
+                return null;
+            XElement current = root;
+            foreach (XElement wanted in path)
+            {
+                XAttribute key = KeyNames.Select(k => wanted.Attribute(k)).FirstOrDefault(a => a != null);
+                if (key != null)
+                    current = current.Elements(wanted.Name).FirstOrDefault(c => (string)c.Attribute(key.Name) == key.Value);
+                else
+                    current = current.Elements(wanted.Name).ElementAtOrDefault(wanted.ElementsBeforeSelf(wanted.Name).Count());
+                if (current == null)
+                    return null;
+            }
+            return current;
+        }
+
+        private static readonly string[] KeyNames = { "Id", "ID", "Field", "Name", "Key", "LoginName", "Url", "AccountName" };
+
+        /// <summary>The next free number for the attribute over the given elements.</summary>
+        internal static int NextNumber(IEnumerable<XElement> elements, string attribute)
+        {
+            return elements.Select(e => (int?)e.Attribute(attribute) ?? 0).DefaultIfEmpty(0).Max() + 1;
+        }
+
         internal static string Attr(XElement element, string name, string fallback = "")
         {
             XAttribute attribute = element.Attribute(name);
@@ -112,13 +148,17 @@ namespace Microsoft.SharePoint
             return bag;
         }
 
-        internal static void WriteProperties(XElement owner, IDictionary bag)
+        /// <summary>Sets (or, for null, removes) one property of a bag, keys matched without case.</summary>
+        internal static void SetProperty(XElement owner, string key, object value)
         {
             XElement properties = Child(owner, "Properties");
-            properties.RemoveNodes();
-            foreach (DictionaryEntry entry in bag)
-                if (entry.Value != null)
-                    properties.Add(new XElement("Property", new XAttribute("Key", entry.Key), new XAttribute("Value", entry.Value)));
+            XElement property = properties.Elements("Property").FirstOrDefault(p => string.Equals(Attr(p, "Key"), key, StringComparison.OrdinalIgnoreCase));
+            if (value == null)
+                property?.Remove();
+            else if (property == null)
+                properties.Add(new XElement("Property", new XAttribute("Key", key), new XAttribute("Value", value)));
+            else
+                property.SetAttributeValue("Value", value);
         }
     }
 }
