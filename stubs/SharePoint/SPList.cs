@@ -11,7 +11,7 @@ namespace Microsoft.SharePoint
 {
     public enum SPBaseType { UnspecifiedBaseType = -1, GenericList = 0, DocumentLibrary = 1, Unused = 2, DiscussionBoard = 3, Survey = 4, Issue = 5 }
 
-    public class SPListCollection : IEnumerable
+    public partial class SPListCollection : IEnumerable
     {
         private readonly SPWeb web;
 
@@ -54,7 +54,7 @@ namespace Microsoft.SharePoint
         public IEnumerator GetEnumerator() { return Lists.GetEnumerator(); }
     }
 
-    public class SPList
+    public partial class SPList
     {
         private readonly FarmRef list;
         private readonly SPWeb web;
@@ -179,12 +179,12 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPDocumentLibrary : SPList
+    public partial class SPDocumentLibrary : SPList
     {
         internal SPDocumentLibrary(XElement element, SPWeb web) : base(element, web) { }
     }
 
-    public class SPPictureLibrary : SPDocumentLibrary
+    public partial class SPPictureLibrary : SPDocumentLibrary
     {
         internal SPPictureLibrary(XElement element, SPWeb web) : base(element, web) { }
     }
@@ -203,7 +203,7 @@ namespace Microsoft.SharePoint
     public enum SPFieldUserSelectionMode { PeopleOnly = 0, PeopleAndGroups = 1 }
 
     /// <summary>A field of a list: its definition is SharePoint's own field schema element.</summary>
-    public class SPField
+    public partial class SPField
     {
         internal readonly XElement Definition;
         internal readonly SPList List;
@@ -278,7 +278,7 @@ namespace Microsoft.SharePoint
         public override string ToString() { return Title; }
     }
 
-    public class SPFieldMultiChoice : SPField
+    public partial class SPFieldMultiChoice : SPField
     {
         internal SPFieldMultiChoice(XElement definition, SPList list) : base(definition, list) { }
 
@@ -295,24 +295,24 @@ namespace Microsoft.SharePoint
         public bool FillInChoice { get { return Flag("FillInChoice"); } }
     }
 
-    public class SPFieldChoice : SPFieldMultiChoice
+    public partial class SPFieldChoice : SPFieldMultiChoice
     {
         internal SPFieldChoice(XElement definition, SPList list) : base(definition, list) { }
     }
 
-    public class SPFieldUrl : SPField
+    public partial class SPFieldUrl : SPField
     {
         internal SPFieldUrl(XElement definition, SPList list) : base(definition, list) { }
     }
 
-    public class SPFieldNumber : SPField
+    public partial class SPFieldNumber : SPField
     {
         internal SPFieldNumber(XElement definition, SPList list) : base(definition, list) { }
 
         public bool ShowAsPercentage { get { return Flag("Percentage"); } }
     }
 
-    public class SPFieldMultiLineText : SPField
+    public partial class SPFieldMultiLineText : SPField
     {
         internal SPFieldMultiLineText(XElement definition, SPList list) : base(definition, list) { }
 
@@ -326,7 +326,7 @@ namespace Microsoft.SharePoint
         public bool AppendOnly { get { return Flag("AppendOnly"); } }
     }
 
-    public class SPFieldLookup : SPField
+    public partial class SPFieldLookup : SPField
     {
         internal SPFieldLookup(XElement definition, SPList list) : base(definition, list) { }
 
@@ -338,7 +338,7 @@ namespace Microsoft.SharePoint
         public bool AllowMultipleValues { get { return Flag("Mult") || TypeAsString.EndsWith("Multi"); } }
     }
 
-    public class SPFieldUser : SPFieldLookup
+    public partial class SPFieldUser : SPFieldLookup
     {
         internal SPFieldUser(XElement definition, SPList list) : base(definition, list) { }
 
@@ -350,7 +350,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPFieldCollection : IEnumerable
+    public partial class SPFieldCollection : IEnumerable
     {
         private readonly List<SPField> fields;
 
@@ -415,7 +415,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>A lookup value as SharePoint writes it: "id;#text".</summary>
-    public class SPFieldLookupValue
+    public partial class SPFieldLookupValue
     {
         public SPFieldLookupValue() { }
 
@@ -446,7 +446,7 @@ namespace Microsoft.SharePoint
         public override string ToString() { return LookupId + ";#" + (LookupValue ?? ""); }
     }
 
-    public class SPFieldLookupValueCollection : List<SPFieldLookupValue>
+    public partial class SPFieldLookupValueCollection : List<SPFieldLookupValue>
     {
         public SPFieldLookupValueCollection() { }
 
@@ -461,7 +461,7 @@ namespace Microsoft.SharePoint
         public override string ToString() { return string.Join(";#", this.Select(v => v.ToString())); }
     }
 
-    public class SPContentTypeId
+    public partial class SPContentTypeId
     {
         private readonly string id;
 
@@ -472,7 +472,7 @@ namespace Microsoft.SharePoint
         public override string ToString() { return id; }
     }
 
-    public class SPContentType
+    public partial class SPContentType
     {
         private readonly XElement definition;
         private readonly SPList list;
@@ -496,7 +496,7 @@ namespace Microsoft.SharePoint
         public SPList ParentList { get { return list; } }
     }
 
-    public class SPContentTypeCollection : IEnumerable
+    public partial class SPContentTypeCollection : IEnumerable
     {
         private readonly List<SPContentType> contentTypes;
 
@@ -532,7 +532,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>A view: its Query holds the CAML Where/OrderBy, ViewFields the FieldRef names, RowLimit the page size.</summary>
-    public class SPView
+    public partial class SPView
     {
         private readonly XElement definition;
         private readonly SPList list;
@@ -570,7 +570,7 @@ namespace Microsoft.SharePoint
         public SPList ParentList { get { return list; } }
     }
 
-    public class SPViewFieldCollection : IEnumerable
+    public partial class SPViewFieldCollection : IEnumerable
     {
         private readonly List<string> names;
 
@@ -585,7 +585,7 @@ namespace Microsoft.SharePoint
         public IEnumerator GetEnumerator() { return names.GetEnumerator(); }
     }
 
-    public class SPViewCollection : IEnumerable
+    public partial class SPViewCollection : IEnumerable
     {
         private readonly List<SPView> views;
 
@@ -626,7 +626,7 @@ namespace Microsoft.SharePoint
 {
     /// <summary>An external data column (Type BusinessData): the entity and field it shows, the field holding the
     /// encoded identity (RelatedField), and its secondary fields (SecondaryFieldBdcNames, encoded).</summary>
-    public class SPBusinessDataField : SPField
+    public partial class SPBusinessDataField : SPField
     {
         internal SPBusinessDataField(System.Xml.Linq.XElement definition, SPList list) : base(definition, list) { }
 

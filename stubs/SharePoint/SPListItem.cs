@@ -145,7 +145,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPListItem
+    public partial class SPListItem
     {
         private readonly SPList list;
         private FarmRef item;
@@ -410,7 +410,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPListItemCollection : IEnumerable
+    public partial class SPListItemCollection : IEnumerable
     {
         private readonly SPList list;
         private readonly List<SPListItem> items;
@@ -446,7 +446,7 @@ namespace Microsoft.SharePoint
         public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
     }
 
-    public class SPListItemVersion
+    public partial class SPListItemVersion
     {
         private readonly XElement version;
         private readonly SPListItem item;
@@ -487,7 +487,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPListItemVersionCollection : IEnumerable
+    public partial class SPListItemVersionCollection : IEnumerable
     {
         private readonly List<SPListItemVersion> versions;
 
@@ -514,7 +514,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>The attachments of a list item: its Attachments/Attachment Name elements (content in base 64).</summary>
-    public class SPAttachmentCollection : IEnumerable
+    public partial class SPAttachmentCollection : IEnumerable
     {
         private readonly SPListItem item;
 
@@ -587,7 +587,7 @@ namespace Microsoft.SharePoint
         public IEnumerator GetEnumerator() { return Names.GetEnumerator(); }
     }
 
-    public class SPModerationInformation
+    public partial class SPModerationInformation
     {
         private readonly SPListItem item;
 
@@ -607,7 +607,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>A folder: a list's root folder, a folder item below it, or the Attachments folders of a list.</summary>
-    public class SPFolder
+    public partial class SPFolder
     {
         private readonly SPWeb web;
         private readonly string serverRelativeUrl;
@@ -713,7 +713,7 @@ namespace Microsoft.SharePoint
         internal SPWeb Web { get { return web; } }
     }
 
-    public class SPFolderCollection : IEnumerable
+    public partial class SPFolderCollection : IEnumerable
     {
         private readonly List<SPFolder> folders;
 
@@ -739,7 +739,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>A document (the File element of a library item) or an attachment of a list item.</summary>
-    public class SPFile
+    public partial class SPFile
     {
         private readonly SPListItem item;
         private readonly SPListItem owner;
@@ -878,7 +878,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPFileCollection : IEnumerable
+    public partial class SPFileCollection : IEnumerable
     {
         private readonly SPFolder folder;
         private readonly SPWeb web;

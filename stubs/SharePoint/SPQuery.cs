@@ -10,7 +10,7 @@ using System.Xml.Linq;
 
 namespace Microsoft.SharePoint
 {
-    public class SPQuery
+    public partial class SPQuery
     {
         public SPQuery() { Query = ""; }
 

@@ -97,12 +97,12 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPException : Exception
+    public partial class SPException : Exception
     {
         public SPException(string message) : base(message) { }
     }
 
-    public class SPSite : IDisposable
+    public partial class SPSite : IDisposable
     {
         private readonly Uri uri;
         private readonly FarmRef site;
@@ -159,7 +159,7 @@ namespace Microsoft.SharePoint
         public void Dispose() { }
     }
 
-    public class SPWeb : IDisposable
+    public partial class SPWeb : IDisposable
     {
         private readonly FarmRef web;
         private SPSite site;
@@ -321,7 +321,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>The web's property bag: keys kept in lower case, Update writes the entries changed since read.</summary>
-    public class SPPropertyBag : StringDictionary
+    public partial class SPPropertyBag : StringDictionary
     {
         private readonly FarmRef owner;
         private readonly Dictionary<string, string> read = new Dictionary<string, string>();
@@ -360,7 +360,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPRegionalSettings
+    public partial class SPRegionalSettings
     {
         private readonly XElement element;
 
@@ -374,7 +374,7 @@ namespace Microsoft.SharePoint
     }
 
     /// <summary>The web of the current HTTP request: the one whose URL is the longest prefix of the request URL.</summary>
-    public class SPContext
+    public partial class SPContext
     {
         private readonly SPWeb web;
 
@@ -421,7 +421,7 @@ namespace Microsoft.SharePoint
         }
     }
 
-    public class SPServiceContext
+    public partial class SPServiceContext
     {
         private SPServiceContext(SPSite site) { Site = site; }
 

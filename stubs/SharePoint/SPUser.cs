@@ -8,7 +8,7 @@ using System.Xml.Linq;
 
 namespace Microsoft.SharePoint
 {
-    public class SPUser
+    public partial class SPUser
     {
         internal const string SystemAccount = "SHAREPOINT\\system";
         private readonly FarmRef user;
@@ -81,7 +81,7 @@ namespace Microsoft.SharePoint
         public override string ToString() { return LoginName; }
     }
 
-    public class SPUserCollection : IEnumerable
+    public partial class SPUserCollection : IEnumerable
     {
         private readonly SPWeb web;
         private readonly SPGroup group;
@@ -121,7 +121,7 @@ namespace Microsoft.SharePoint
         public IEnumerator GetEnumerator() { return Users.GetEnumerator(); }
     }
 
-    public class SPGroup
+    public partial class SPGroup
     {
         private readonly FarmRef group;
         private readonly SPWeb web;
@@ -165,7 +165,7 @@ namespace Microsoft.SharePoint
         public override string ToString() { return Name; }
     }
 
-    public class SPGroupCollection : IEnumerable
+    public partial class SPGroupCollection : IEnumerable
     {
         private readonly SPWeb web;
         private readonly int? memberId;
@@ -218,7 +218,7 @@ namespace Microsoft.SharePoint
     [Flags]
     public enum SPPrincipalSource { None = 0, UserInfoList = 1, Windows = 2, MembershipProvider = 4, RoleProvider = 8, All = 15 }
 
-    public class SPPrincipalInfo
+    public partial class SPPrincipalInfo
     {
         internal SPPrincipalInfo(int principalId, string loginName, string displayName, string email, bool isSharePointGroup)
         {

@@ -7,7 +7,7 @@ using System.Xml.Linq;
 
 namespace Microsoft.SharePoint.Administration
 {
-    public class SPFarm
+    public partial class SPFarm
     {
         private readonly XElement element;
         private Hashtable properties;
@@ -63,7 +63,7 @@ namespace Microsoft.SharePoint.Administration
 
     public enum SPServerRole { Invalid, WebFrontEnd, Application, SingleServer }
 
-    public class SPServer
+    public partial class SPServer
     {
         private readonly XElement element;
         internal SPServer(XElement element) { this.element = element; }
@@ -71,11 +71,11 @@ namespace Microsoft.SharePoint.Administration
         public SPServerRole Role { get { return (SPServerRole)Enum.Parse(typeof(SPServerRole), FarmStore.Attr(element, "Role", "Invalid")); } }
     }
 
-    public class SPService
+    public partial class SPService
     {
     }
 
-    public class SPServiceCollection
+    public partial class SPServiceCollection
     {
         /// <summary>The farm's service of that kind.</summary>
         public T GetValue<T>() where T : SPService
