@@ -1,0 +1,12 @@
+using System;
+
+namespace BELRELIO.PowerWebForms
+{
+    public enum FormControlValueType
+    {
+        Text,
+        Number,
+        DateTime,
+        Boolean
+    }
+}
