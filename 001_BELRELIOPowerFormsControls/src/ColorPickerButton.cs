@@ -54,7 +54,7 @@ namespace BELRELIO.PowerForms.Controls
 
             // The transparent canvas covers the whole plugin area, so a click anywhere outside the
             // picker closes the popup.
-            Size areaSize = new Size(Application.Current.Host.Content.ActualWidth, Application.Current.Host.Content.ActualHeight);
+            Size areaSize = new Size(Application.Current.MainWindow.ActualWidth, Application.Current.MainWindow.ActualHeight);
             _popupClosingCanvas.Width = areaSize.Width;
             _popupClosingCanvas.Height = areaSize.Height;
 
@@ -64,7 +64,7 @@ namespace BELRELIO.PowerForms.Controls
             if (FlowDirection == FlowDirection.RightToLeft)
                 x = areaSize.Width - x;
 
-            FrameworkElement rootVisual = Application.Current.RootVisual as FrameworkElement;
+            FrameworkElement rootVisual = Application.Current.MainWindow.Content as FrameworkElement;
             // 160 is taken as the picker size. With a root width of 1000 and a button at x 900, x
             // becomes 840.
             double totalX = x + 160;
@@ -110,6 +110,8 @@ namespace BELRELIO.PowerForms.Controls
             if (_popup == null)
             {
                 _popup = new Popup();
+                _popup.PlacementTarget = Application.Current.MainWindow;
+                _popup.Placement = PlacementMode.Relative;
                 _popup.Opened += new EventHandler(Popup_Opened);
                 _popup.Closed += new EventHandler(Popup_Closed);
                 _popupRoot = new Canvas();
@@ -139,7 +141,7 @@ namespace BELRELIO.PowerForms.Controls
 
         Point CalculateControlCoords(UIElement element)
         {
-            GeneralTransform transform = element.TransformToVisual(Application.Current.RootVisual);
+            GeneralTransform transform = element.TransformToVisual(Application.Current.MainWindow);
             Point coords = transform.Transform(new Point(0, 0));
             // Offsets by this button's height to place the popup just below it.
             coords.Y += ActualHeight;
@@ -150,8 +152,8 @@ namespace BELRELIO.PowerForms.Controls
         {
             // Hit-tests the click point against the button to tell whether the closing click was
             // on the button.
-            var _els = VisualTreeHelper.FindElementsInHostCoordinates(e.GetPosition(Application.Current.RootVisual), this);
-            if (_els != null && _els.Contains(this))
+            var _els = VisualTreeHelper.HitTest(this, e.GetPosition(this));
+            if (_els != null)
             {
                 VisualStateManager.GoToState(this, "MouseOver", true);
                 _skipStateChange = true;

@@ -106,7 +106,7 @@ namespace BELRELIO.PowerForms.Controls
                             Binding _binding = null;
                             if (_c is DataGridBoundColumn)
                             {
-                                _binding = (_c as DataGridBoundColumn).Binding;
+                                _binding = (_c as DataGridBoundColumn).Binding as Binding;
                             }
 
                             // Template

@@ -55,6 +55,8 @@ namespace BELRELIO.PowerForms.Controls {
 			LayoutRoot.Height = size.Height;
 			lbl_Header.Text = header;
 			popup = new Popup();
+			popup.PlacementTarget = Application.Current.MainWindow;
+			popup.Placement = PlacementMode.Relative;
 			popup.Child = this;
 			popup.VerticalOffset = pos.Y;
 			popup.HorizontalOffset = pos.X;
@@ -94,15 +96,15 @@ namespace BELRELIO.PowerForms.Controls {
 		}
 		public void ShowDialog(DialogWindow parent = null) {
 			parentWindow = parent;
-			// ShowDialog needs RootVisual to be a UserControl whose Content is a Grid. A bare one
-			// is created only when nothing has been set yet.
-			if (System.Windows.Application.Current.RootVisual == null) {
+			// ShowDialog needs the root visual (the main window's Content) to be a UserControl whose
+			// Content is a Grid. A bare one is created only when nothing has been set yet.
+			if (System.Windows.Application.Current.MainWindow.Content == null) {
 				UserControl uc = new UserControl();
 				Grid g = new Grid();
 				uc.Content = g;
-				System.Windows.Application.Current.RootVisual = uc;
+				System.Windows.Application.Current.MainWindow.Content = uc;
 			}
-			var root = (((System.Windows.Application.Current.RootVisual as UserControl).Content) as Grid);
+			var root = (((System.Windows.Application.Current.MainWindow.Content as UserControl).Content) as Grid);
 			//	  Blocker part
 			this.blocker = new Canvas();
 			if (CloseOnBackgroundClick) {
@@ -151,7 +153,7 @@ namespace BELRELIO.PowerForms.Controls {
 		public void Close() {
 			// The blocker is null when the dialog was opened with Show instead of ShowDialog.
 			if (this.blocker != null) {
-				var root = (((System.Windows.Application.Current.RootVisual as UserControl).Content) as Grid);
+				var root = (((System.Windows.Application.Current.MainWindow.Content as UserControl).Content) as Grid);
 				root.Children.Remove(this.blocker);
 			}
 			if (parentWindow != null) {
@@ -176,11 +178,11 @@ namespace BELRELIO.PowerForms.Controls {
 				if (popup.HorizontalOffset < 0) {
 					popup.HorizontalOffset = 0;
 				}
-				double bh = Application.Current.Host.Content.ActualHeight - popupChild.ActualHeight;
+				double bh = Application.Current.MainWindow.ActualHeight - popupChild.ActualHeight;
 				if (popup.VerticalOffset > bh) {
 					popup.VerticalOffset = bh;
 				}
-				double bw = Application.Current.Host.Content.ActualWidth - popupChild.ActualWidth;
+				double bw = Application.Current.MainWindow.ActualWidth - popupChild.ActualWidth;
 				if (popup.HorizontalOffset > bw) {
 					popup.HorizontalOffset = bw;
 				}
@@ -259,7 +261,7 @@ namespace BELRELIO.PowerForms.Controls {
 			msgForm.FontSize = fontSize;
 			var size = new Size(300, 330);
 			// Centers the box on the host. For example, 1000×800 gives (350,235).
-			var pos = new Point((Application.Current.Host.Content.ActualWidth / 2d) - (size.Width / 2d), (Application.Current.Host.Content.ActualHeight / 2d) - (size.Height / 2d));
+			var pos = new Point((Application.Current.MainWindow.ActualWidth / 2d) - (size.Width / 2d), (Application.Current.MainWindow.ActualHeight / 2d) - (size.Height / 2d));
 			msgForm.Init(x, header, pos, size);
 			x.CloseClicked += (s2, e2) => {
 				msgForm.Close();

@@ -7,9 +7,6 @@ using BELRELIO.PowerForms.Lib.WSData;
 using FieldInfo = System.Reflection.FieldInfo;
 using BELRELIO.PowerForms.Lib;
 using BELRELIO.PowerForms.Lib.WSListInfo;
-using BELRELIO.PowerForms.Lib.ContentController;
-using BELRELIO.PowerForms.Lib.ControlTypes;
-using BELRELIO.PowerForms.Lib.ControlTypes.TextControl;
 namespace BELRELIO.PowerForms.Lib
 {
     public class ListInfoEventArgs : EventArgs

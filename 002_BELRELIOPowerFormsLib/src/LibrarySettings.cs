@@ -28,7 +28,7 @@ namespace BELRELIO.PowerForms.Lib
         public static bool DEBUG_MODE = false;
         public static string ControllerResponsePrefix = "{BELRELIO_POWERFORMS_RESULT}";
 
-        public static string VersionEncryptionKey = "VERSION_ENCRYPTION_KEY";
+        public static string VersionEncryptionKey = "VERSION_ENCRYPTION_KEY__";
 
         private static Version _ApplicationVersion = null;
         public static Version ApplicationVersion

@@ -3,10 +3,54 @@
 namespace BELRELIO.PowerForms.Lib.WSData {
     
     
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<DataServicesSoap>, DataServicesSoap {
         
+        private System.EventHandler<LoadUserProfileCompletedEventArgs> ct;
+
+        private System.EventHandler<CopyFileCompletedEventArgs> cu;
+
+        private System.EventHandler<CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs> cv;
+
+        private System.EventHandler<DeleteAttachmentCompletedEventArgs> cw;
+
+        private System.EventHandler<CopyFileToAnotherFarmSiteCompletedEventArgs> cx;
+
+        private System.EventHandler<LoadFolderItemsCompletedEventArgs> cy;
+
+        private System.EventHandler<LoadCompletedEventArgs> cz;
+
+        private System.EventHandler<InsertRecordCompletedEventArgs> da;
+
+        private System.EventHandler<UpdateRecordCompletedEventArgs> db;
+
+        private System.EventHandler<DeleteRecordsCompletedEventArgs> dc;
+
+        private System.EventHandler<DeleteRecordsInAnotherFarmCompletedEventArgs> dd;
+
+        private System.EventHandler<DeleteRecordCompletedEventArgs> de;
+
+        private System.EventHandler<UpdateBatchCompletedEventArgs> df;
+
+        private System.EventHandler<UploadInDocumentLibraryCompletedEventArgs> dg;
+
+        private System.EventHandler<GetTermsByTermSetCompletedEventArgs> dh;
+
+        private System.EventHandler<GetAllTermsCompletedEventArgs> di;
+
+        private System.EventHandler<GetBDCDataCompletedEventArgs> dj;
+
+        private System.EventHandler<GetWebServiceDataCompletedEventArgs> dk;
+
+        private System.EventHandler<GetWebServiceDataInJSONCompletedEventArgs> dl;
+
+        private System.EventHandler<StoreCredentialsCompletedEventArgs> dm;
+
+        private System.EventHandler<GetStoredCredentialsCompletedEventArgs> dn;
+
+        private System.EventHandler<GetFormDesignCompletedEventArgs> dp;
+
+        private System.EventHandler<GetFormDesignInXMlCompletedEventArgs> dq;
+
         public event System.EventHandler<LoadUserProfileCompletedEventArgs> LoadUserProfileCompleted {
             add { ct += value; }
             remove { ct -= value; }

@@ -1,8 +1,6 @@
 namespace BELRELIO.PowerForms.Lib.WSData {
     
     
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<DataServicesSoap>, DataServicesSoap {
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
@@ -203,9 +201,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnLoadUserProfileCompleted(object state) {
-            if ((this.LoadUserProfileCompleted != null)) {
+            if ((this.ct != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.LoadUserProfileCompleted(this, new LoadUserProfileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.ct(this, new LoadUserProfileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -261,9 +259,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnCopyFileCompleted(object state) {
-            if ((this.CopyFileCompleted != null)) {
+            if ((this.cu != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.CopyFileCompleted(this, new CopyFileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.cu(this, new CopyFileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -325,9 +323,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnCopyListItemWithAttachmentsToAnotherFarmSiteCompleted(object state) {
-            if ((this.CopyListItemWithAttachmentsToAnotherFarmSiteCompleted != null)) {
+            if ((this.cv != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.CopyListItemWithAttachmentsToAnotherFarmSiteCompleted(this, new CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.cv(this, new CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -384,9 +382,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteAttachmentCompleted(object state) {
-            if ((this.DeleteAttachmentCompleted != null)) {
+            if ((this.cw != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.DeleteAttachmentCompleted(this, new DeleteAttachmentCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.cw(this, new DeleteAttachmentCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -444,9 +442,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnCopyFileToAnotherFarmSiteCompleted(object state) {
-            if ((this.CopyFileToAnotherFarmSiteCompleted != null)) {
+            if ((this.cx != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.CopyFileToAnotherFarmSiteCompleted(this, new CopyFileToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.cx(this, new CopyFileToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         

@@ -1,14 +1,12 @@
 namespace BELRELIO.PowerForms.Lib.WSData {
     
     
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>, BELRELIO.PowerForms.Lib.WSData.DataServicesSoap {
         
         private void OnLoadFolderItemsCompleted(object state) {
-            if ((this.LoadFolderItemsCompleted != null)) {
+            if ((this.cy != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.LoadFolderItemsCompleted(this, new LoadFolderItemsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.cy(this, new LoadFolderItemsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -62,9 +60,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnLoadCompleted(object state) {
-            if ((this.LoadCompleted != null)) {
+            if ((this.cz != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.LoadCompleted(this, new LoadCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.cz(this, new LoadCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -119,9 +117,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnInsertRecordCompleted(object state) {
-            if ((this.InsertRecordCompleted != null)) {
+            if ((this.da != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.InsertRecordCompleted(this, new InsertRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.da(this, new InsertRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -171,9 +169,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnUpdateRecordCompleted(object state) {
-            if ((this.UpdateRecordCompleted != null)) {
+            if ((this.db != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.UpdateRecordCompleted(this, new UpdateRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.db(this, new UpdateRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -225,9 +223,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteRecordsCompleted(object state) {
-            if ((this.DeleteRecordsCompleted != null)) {
+            if ((this.dc != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.DeleteRecordsCompleted(this, new DeleteRecordsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dc(this, new DeleteRecordsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -285,9 +283,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteRecordsInAnotherFarmCompleted(object state) {
-            if ((this.DeleteRecordsInAnotherFarmCompleted != null)) {
+            if ((this.dd != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.DeleteRecordsInAnotherFarmCompleted(this, new DeleteRecordsInAnotherFarmCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dd(this, new DeleteRecordsInAnotherFarmCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -341,9 +339,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteRecordCompleted(object state) {
-            if ((this.DeleteRecordCompleted != null)) {
+            if ((this.de != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.DeleteRecordCompleted(this, new DeleteRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.de(this, new DeleteRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -390,9 +388,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnUpdateBatchCompleted(object state) {
-            if ((this.UpdateBatchCompleted != null)) {
+            if ((this.df != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.UpdateBatchCompleted(this, new UpdateBatchCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.df(this, new UpdateBatchCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -462,9 +460,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnUploadInDocumentLibraryCompleted(object state) {
-            if ((this.UploadInDocumentLibraryCompleted != null)) {
+            if ((this.dg != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.UploadInDocumentLibraryCompleted(this, new UploadInDocumentLibraryCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dg(this, new UploadInDocumentLibraryCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         

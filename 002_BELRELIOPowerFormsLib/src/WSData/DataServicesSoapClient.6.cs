@@ -41,12 +41,12 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         /// no subscriber, the result, including any error, is discarded without notice.
         /// </summary>
         private void OnGetTermsByTermSetCompleted(object state) {
-            if ((this.GetTermsByTermSetCompleted != null)) {
+            if ((this.dh != null)) {
                 // The state is the InvokeAsyncCompletedEventArgs that ClientBase builds for this
                 // operation. The cast holds as long as this method is wired up only as the
                 // completion callback in GetTermsByTermSetAsync.
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetTermsByTermSetCompleted(this, new GetTermsByTermSetCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dh(this, new GetTermsByTermSetCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -129,9 +129,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         private void OnGetAllTermsCompleted(object state) {
             // The event is read only at completion, so a handler attached after GetAllTermsAsync
             // was called but before the reply arrives still receives the result.
-            if ((this.GetAllTermsCompleted != null)) {
+            if ((this.di != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetAllTermsCompleted(this, new GetAllTermsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.di(this, new GetAllTermsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -192,9 +192,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetBDCDataCompleted(object state) {
-            if ((this.GetBDCDataCompleted != null)) {
+            if ((this.dj != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetBDCDataCompleted(this, new GetBDCDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dj(this, new GetBDCDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -248,9 +248,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetWebServiceDataCompleted(object state) {
-            if ((this.GetWebServiceDataCompleted != null)) {
+            if ((this.dk != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetWebServiceDataCompleted(this, new GetWebServiceDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dk(this, new GetWebServiceDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -299,9 +299,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetWebServiceDataInJSONCompleted(object state) {
-            if ((this.GetWebServiceDataInJSONCompleted != null)) {
+            if ((this.dl != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetWebServiceDataInJSONCompleted(this, new GetWebServiceDataInJSONCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dl(this, new GetWebServiceDataInJSONCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -358,9 +358,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnStoreCredentialsCompleted(object state) {
-            if ((this.StoreCredentialsCompleted != null)) {
+            if ((this.dm != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.StoreCredentialsCompleted(this, new StoreCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dm(this, new StoreCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -414,9 +414,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetStoredCredentialsCompleted(object state) {
-            if ((this.GetStoredCredentialsCompleted != null)) {
+            if ((this.dn != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetStoredCredentialsCompleted(this, new GetStoredCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dn(this, new GetStoredCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -479,9 +479,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         /// changes, and it has to match the delegate type of GetFormDesignCompleted.
         /// </summary>
         private void OnGetFormDesignCompleted(object state) {
-            if ((this.GetFormDesignCompleted != null)) {
+            if ((this.dp != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetFormDesignCompleted(this, new GetFormDesignCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dp(this, new GetFormDesignCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -549,9 +549,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetFormDesignInXMlCompleted(object state) {
-            if ((this.GetFormDesignInXMlCompleted != null)) {
+            if ((this.dq != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetFormDesignInXMlCompleted(this, new GetFormDesignInXMlCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.dq(this, new GetFormDesignInXMlCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         

@@ -3,8 +3,6 @@
 namespace BELRELIO.PowerForms.Lib.WSData {
     
     
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<DataServicesSoap>, DataServicesSoap {
         
     private partial class DataServicesSoapClientChannel : ChannelBase<DataServicesSoap>, DataServicesSoap {

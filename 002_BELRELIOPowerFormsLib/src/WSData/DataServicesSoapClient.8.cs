@@ -5,8 +5,6 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     using System;
     
     
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [DebuggerStepThroughAttribute()]
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<DataServicesSoap>, BELRELIO.PowerForms.Lib.WSData.DataServicesSoap {
         private partial class DataServicesSoapClientChannel : System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.ChannelBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>, BELRELIO.PowerForms.Lib.WSData.DataServicesSoap {
             public BELRELIO.PowerForms.Lib.WSData.ListItemCollectionResult EndLoadFolderItems(System.IAsyncResult result) {

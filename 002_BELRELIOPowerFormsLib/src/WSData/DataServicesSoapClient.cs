@@ -294,7 +294,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
             }
         }
 
-        public DataServicesSoapClient() {
+        // No ServiceReferences.ClientConfig on the desktop: the binding and address it gave, relative addresses resolved as against the host.
+        public DataServicesSoapClient() : 
+                base(BELRELIO.PowerForms.Lib.Utils.CreateServiceBinding(LibrarySettings.WebServicesUrl), new System.ServiceModel.EndpointAddress(new System.Uri(new System.Uri("http://localhost/"), LibrarySettings.WebServicesUrl + "/PWFDataServices.asmx"))) {
         }
 
         public DataServicesSoapClient(string endpointConfigurationName) : 

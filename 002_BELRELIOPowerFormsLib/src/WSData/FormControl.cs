@@ -2,7 +2,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     
     /// <remarks/>
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     public class FormControl : object, System.ComponentModel.INotifyPropertyChanged {

@@ -5,7 +5,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     /// <remarks/>
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://webservice.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class List : object, System.ComponentModel.INotifyPropertyChanged {
         
         private ContentType selectedContentTypeField;
@@ -399,7 +399,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     /// <remarks/>
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://webservice.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class FormTemplate : object, System.ComponentModel.INotifyPropertyChanged {
         
         private List mossListField;

@@ -1,7 +1,7 @@
 namespace BELRELIO.PowerForms.Lib.WSData {
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
-    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://formservice.example/")]
+    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class Field : object, global::System.ComponentModel.INotifyPropertyChanged {
         
         private string descriptionField;
@@ -439,7 +439,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
-    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://formservice.example/")]
+    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class BDCField : object, global::System.ComponentModel.INotifyPropertyChanged {
         
         private string systemInstanceField;
@@ -549,7 +549,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
-    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://formservice.example/")]
+    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class SearchSpec : object, global::System.ComponentModel.INotifyPropertyChanged {
         
         private bool leftParenthesisField;
@@ -691,7 +691,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
-    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://formservice.example/")]
+    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class FormSection : object, global::System.ComponentModel.INotifyPropertyChanged {
         
         private string headerField;
@@ -933,7 +933,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
-    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://formservice.example/")]
+    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class TabSection : object, global::System.ComponentModel.INotifyPropertyChanged {
         
         private string headerField;
@@ -1067,7 +1067,7 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
-    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://formservice.example/")]
+    [global::System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class FormTab : object, global::System.ComponentModel.INotifyPropertyChanged {
         
         private string headerField;
