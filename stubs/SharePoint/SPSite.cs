@@ -389,7 +389,7 @@ namespace Microsoft.SharePoint
                     return null;
                 if (http.Items["SPContext.Current"] is SPContext known)
                     return known;
-                XElement element = SPAddress.Web(http.Request.Url.ToString());
+                XElement element = SPAddress.Web(new Uri(http.Request.Url, http.Request.RawUrl).ToString());
                 if (element == null)
                     return null;
                 var context = new SPContext(new SPWeb(element, null));
