@@ -8,6 +8,7 @@ namespace BELRELIO.PowerForms {
 	using BELRELIO.PowerForms.RunTimeDesign;
 	using System.Linq;
 	using BELRELIO.PowerForms.Lib;
+	using WSListInfo = BELRELIO.PowerForms.Lib.WSListInfo;
 	using System.Collections.Generic;
 	using BELRELIO.PowerForms.Core.ControlConfiguration;
 	using BELRELIO.PowerForms.Controls;
@@ -641,7 +642,7 @@ namespace BELRELIO.PowerForms {
 			Size s = new Size(300, 330);
 			// The dialog is centred in the host. For example, with an 800-pixel-wide host: 800 / 2
 			// - 300 / 2 = 250.
-			Point p = new Point(Application.Current.Host.Content.ActualWidth / 2 - s.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - s.Height / 2);
+			Point p = new Point(Application.Current.MainWindow.ActualWidth / 2 - s.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - s.Height / 2);
 			w.Init(f, "Setup Calculation Formula", p, s);
 			f.OKClicked += new EventHandler(
 				(s2, e2) =>
@@ -772,7 +773,7 @@ namespace BELRELIO.PowerForms {
 			DialogWindow w = new DialogWindow();
 			w.FontFamily = FontFamily;
 			Size s = new Size(300, 330);
-			Point p = new Point(Application.Current.Host.Content.ActualWidth / 2 - s.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - s.Height / 2);
+			Point p = new Point(Application.Current.MainWindow.ActualWidth / 2 - s.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - s.Height / 2);
 			w.Init(l, "Setup Criteria", p, s);
 			l.OKClicked += new EventHandler(
 				(s2, e2) =>
@@ -1106,7 +1107,7 @@ namespace BELRELIO.PowerForms {
 					BELRELIO.PowerForms.Controls.DialogWindow w = new BELRELIO.PowerForms.Controls.DialogWindow();
 					w.FontFamily = FontFamily;
 					Size s = new Size(300, 330);
-					Point p = new Point(Application.Current.Host.Content.ActualWidth / 2 - s.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - s.Height / 2);
+					Point p = new Point(Application.Current.MainWindow.ActualWidth / 2 - s.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - s.Height / 2);
 					w.Init(f, "Select Groups", p, s);
 					f.OKClicked += new EventHandler(
 						(s3, e3) =>

@@ -11,6 +11,7 @@ using System.Windows.Media.Animation;
 using BELRELIO.PowerForms.Controls;
 using BELRELIO.PowerForms.Core;
 using BELRELIO.PowerForms.Lib;
+using WSListInfo = BELRELIO.PowerForms.Lib.WSListInfo;
 using BELRELIO.PowerForms.Lib.WSListInfo;
 using BELRELIO.PowerForms.RunTimeDesign;
 
@@ -21,7 +22,7 @@ namespace BELRELIO.PowerForms
     {
         protected object locker = new object();
         public Action SaveDelegate;
-        public FormOpenDesignModes OpenDesignMode = FormOpenDesignModes.NONE;
+        public FormOpenDesignModes OpenDesignMode = FormOpenDesignModes.Default;
         public string ExcludedColumns = "";
 
         RunTimeDesigner runTimeDesigner = null;
@@ -332,7 +333,7 @@ namespace BELRELIO.PowerForms
             // from opacity 0.
             ShowDesigner(true);
             runTimeDesigner.Init(FormTemplate);
-            story_ExpandDesigner.Begin();
+            ((Storyboard)Resources["story_ExpandDesigner"]).Begin(this);
         }
 
         private void ShowDesigner(bool show)
@@ -414,8 +415,8 @@ namespace BELRELIO.PowerForms
             Size childWindowSize = new Size(450, 350);
             // Centres a 450x350 window on the host. For example, a 1024x768 host gives (287, 209).
             Point winPosition = new Point(
-                (Application.Current.Host.Content.ActualWidth / 2) - (childWindowSize.Width / 2),
-                (Application.Current.Host.Content.ActualHeight / 2) - (childWindowSize.Height / 2));
+                (Application.Current.MainWindow.ActualWidth / 2) - (childWindowSize.Width / 2),
+                (Application.Current.MainWindow.ActualHeight / 2) - (childWindowSize.Height / 2));
 
             dw.Init(content, "Log", winPosition, childWindowSize);
             // Closing detaches from the static Logger event and nulls both fields, which

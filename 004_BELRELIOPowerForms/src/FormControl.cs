@@ -5,6 +5,11 @@ using System.Linq;
 using BELRELIO.PowerForms.Core;
 using BELRELIO.PowerForms.Lib;
 using BELRELIO.PowerForms.Lib.WSData;
+using ListQuery = BELRELIO.PowerForms.Core.ListQuery;
+using SQLQuery = BELRELIO.PowerForms.Core.SQLQuery;
+using WebServiceCall = BELRELIO.PowerForms.Core.WebServiceCall;
+using SearchSpec = BELRELIO.PowerForms.Core.SearchSpec;
+using SQLQueryParameter = BELRELIO.PowerForms.Core.SQLQueryParameter;
 
 using System.ComponentModel;
 using System.Text;
@@ -14,7 +19,7 @@ using System.Windows.Media;
 
 namespace BELRELIO.PowerForms
 {
-    public class FormControl : INotifyPropertyChanged
+    public class FormControl : INotifyPropertyChanged, IFormControl
     {
         /// <summary>
         /// Both flags start true, so a new control counts as needing a redraw and a data-source

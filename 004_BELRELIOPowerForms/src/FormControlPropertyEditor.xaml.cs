@@ -13,6 +13,7 @@ using System.Windows.Media.Animation;
 using BELRELIO.PowerForms.Core;
 using BELRELIO.PowerForms.Controls;
 using BELRELIO.PowerForms.Lib;
+using WSListInfo = BELRELIO.PowerForms.Lib.WSListInfo;
 using BELRELIO.PowerForms.RunTimeDesign;
 
 namespace BELRELIO.PowerForms
@@ -1288,7 +1289,7 @@ namespace BELRELIO.PowerForms
 			Size windowSize = new Size(300, 330);
 			// The dialog is centred in the plug-in area. For example, a 1000 x 700 host gives a
 			// 300 x 330 window at (350, 185).
-			Point windowPos = new Point((Application.Current.Host.Content.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.Host.Content.ActualHeight / 2) - (windowSize.Height / 2));
+			Point windowPos = new Point((Application.Current.MainWindow.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.MainWindow.ActualHeight / 2) - (windowSize.Height / 2));
 			window.Init(criteriaDesigner, "Setup Criteria", windowPos, windowSize);
 
 			// The text is set only on OK. Cancel closes the window and leaves the criteria
@@ -1306,7 +1307,7 @@ namespace BELRELIO.PowerForms
 			{
 				window.Close();
 			};
-			window.ShowDialog(parentWindow: null);
+			window.ShowDialog(parent: null);
 		}
 
 		private void bt_SetupFormula_Click(object sender, RoutedEventArgs e)
@@ -1326,7 +1327,7 @@ namespace BELRELIO.PowerForms
 			var window = new DialogWindow();
 			window.FontFamily = this.FontFamily;
 			Size windowSize = new Size(300, 330);
-			Point windowPos = new Point((Application.Current.Host.Content.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.Host.Content.ActualHeight / 2) - (windowSize.Height / 2));
+			Point windowPos = new Point((Application.Current.MainWindow.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.MainWindow.ActualHeight / 2) - (windowSize.Height / 2));
 			window.Init(formulaDesigner, "Setup Calculation Formula", windowPos, windowSize);
 
 			formulaDesigner.OKClicked += (s2, e2) =>
@@ -1340,7 +1341,7 @@ namespace BELRELIO.PowerForms
 			{
 				window.Close();
 			};
-			window.ShowDialog(parentWindow: null);
+			window.ShowDialog(parent: null);
 		}
 
 		private void bt_SetupEnabledFormula_Click(object sender, RoutedEventArgs e)
@@ -1358,7 +1359,7 @@ namespace BELRELIO.PowerForms
 			var window = new DialogWindow();
 			window.FontFamily = this.FontFamily;
 			Size windowSize = new Size(300, 330);
-			Point windowPos = new Point((Application.Current.Host.Content.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.Host.Content.ActualHeight / 2) - (windowSize.Height / 2));
+			Point windowPos = new Point((Application.Current.MainWindow.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.MainWindow.ActualHeight / 2) - (windowSize.Height / 2));
 			window.Init(formulaDesigner, "Setup Enabled Formula", windowPos, windowSize);
 
 			formulaDesigner.OKClicked += (s2, e2) =>
@@ -1372,7 +1373,7 @@ namespace BELRELIO.PowerForms
 			{
 				window.Close();
 			};
-			window.ShowDialog(parentWindow: null);
+			window.ShowDialog(parent: null);
 		}
 
 		private void bt_SetupVisibilityFormula_Click(object sender, RoutedEventArgs e)
@@ -1390,7 +1391,7 @@ namespace BELRELIO.PowerForms
 			var window = new DialogWindow();
 			window.FontFamily = this.FontFamily;
 			Size windowSize = new Size(300, 330);
-			Point windowPos = new Point((Application.Current.Host.Content.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.Host.Content.ActualHeight / 2) - (windowSize.Height / 2));
+			Point windowPos = new Point((Application.Current.MainWindow.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.MainWindow.ActualHeight / 2) - (windowSize.Height / 2));
 			window.Init(formulaDesigner, "Setup Visibility Formula", windowPos, windowSize);
 
 			formulaDesigner.OKClicked += (s2, e2) =>
@@ -1405,7 +1406,7 @@ namespace BELRELIO.PowerForms
 				window.Close();
 			};
 
-			window.ShowDialog(parentWindow: null);
+			window.ShowDialog(parent: null);
 		}
 
 		private void bt_HelpValue_Click(object sender, RoutedEventArgs e)
@@ -1632,7 +1633,7 @@ namespace BELRELIO.PowerForms
 				var window = new DialogWindow();
 				window.FontFamily = this.FontFamily;
 				Size windowSize = new Size(300, 330);
-				Point windowPos = new Point((Application.Current.Host.Content.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.Host.Content.ActualHeight / 2) - (windowSize.Height / 2));
+				Point windowPos = new Point((Application.Current.MainWindow.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.MainWindow.ActualHeight / 2) - (windowSize.Height / 2));
 				window.Init(ug, "Select Groups", windowPos, windowSize);
 
 				ug.OKClicked += (s3, e3) =>
@@ -1648,7 +1649,7 @@ namespace BELRELIO.PowerForms
 					window.Close();
 				};
 
-				window.ShowDialog(parentWindow: null);
+				window.ShowDialog(parent: null);
 			};
 			bt_SelectGroups.IsEnabled = false;
 			loader.Load("");
@@ -1751,16 +1752,16 @@ namespace BELRELIO.PowerForms
 			};
 			// The script editor fills the host less 20 pixels, so centring leaves 10 pixels on
 			// every side.
-			Size windowSize = new Size(Application.Current.Host.Content.ActualWidth - 20, Application.Current.Host.Content.ActualHeight - 20);
-			Point windowPos = new Point((Application.Current.Host.Content.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.Host.Content.ActualHeight / 2) - (windowSize.Height / 2));
+			Size windowSize = new Size(Application.Current.MainWindow.ActualWidth - 20, Application.Current.MainWindow.ActualHeight - 20);
+			Point windowPos = new Point((Application.Current.MainWindow.ActualWidth / 2) - (windowSize.Width / 2), (Application.Current.MainWindow.ActualHeight / 2) - (windowSize.Height / 2));
 			window.Init(form, "Edit Script", windowPos, windowSize);
-			window.ShowDialog(parentWindow: null);
+			window.ShowDialog(parent: null);
 		}
 		private void bt_LookupHelp_Click(object sender, RoutedEventArgs e)
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_LookupHelp.TransformToVisual(Application.Current.RootVisual);
+			GeneralTransform trans = bt_LookupHelp.TransformToVisual(Application.Current.MainWindow);
 			// The help menu opens 140 pixels to the left of the button, just below it. In
 			// right-to-left layout, it is anchored at the button edge and mirrored against the
 			// root width.
@@ -1771,7 +1772,7 @@ namespace BELRELIO.PowerForms
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.RootVisual).ActualWidth - offset.X, offset.Y);
+				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Lookup Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#LOOKUP", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1787,7 +1788,7 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_LayoutHelp.TransformToVisual(Application.Current.RootVisual);
+			GeneralTransform trans = bt_LayoutHelp.TransformToVisual(Application.Current.MainWindow);
 			Point offset = trans.Transform(new Point(-140, (double)bt_LayoutHelp.ActualHeight));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1795,7 +1796,7 @@ namespace BELRELIO.PowerForms
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.RootVisual).ActualWidth - offset.X, offset.Y);
+				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Display Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-display-options", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1808,7 +1809,7 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_GeneralHelp.TransformToVisual(Application.Current.RootVisual);
+			GeneralTransform trans = bt_GeneralHelp.TransformToVisual(Application.Current.MainWindow);
 			Point offset = trans.Transform(new Point(-140, (double)bt_GeneralHelp.ActualHeight));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1816,7 +1817,7 @@ namespace BELRELIO.PowerForms
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.RootVisual).ActualWidth - offset.X, offset.Y);
+				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "General Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#GENERAL", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1829,7 +1830,7 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_ValueHelp.TransformToVisual(Application.Current.RootVisual);
+			GeneralTransform trans = bt_ValueHelp.TransformToVisual(Application.Current.MainWindow);
 			Point offset = trans.Transform(new Point(-140, (double)bt_ValueHelp.ActualHeight));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1837,7 +1838,7 @@ namespace BELRELIO.PowerForms
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.RootVisual).ActualWidth - offset.X, offset.Y);
+				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Value Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#VALUE", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1854,7 +1855,7 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_ExtraHelp.TransformToVisual(Application.Current.RootVisual);
+			GeneralTransform trans = bt_ExtraHelp.TransformToVisual(Application.Current.MainWindow);
 			Point offset = trans.Transform(new Point(-140, (double)bt_ExtraHelp.ActualHeight));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1862,7 +1863,7 @@ namespace BELRELIO.PowerForms
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.RootVisual).ActualWidth - offset.X, offset.Y);
+				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Extra Configuration Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#EXTRA", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1875,7 +1876,7 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_ScriptHelp.TransformToVisual(Application.Current.RootVisual);
+			GeneralTransform trans = bt_ScriptHelp.TransformToVisual(Application.Current.MainWindow);
 			Point offset = trans.Transform(new Point(-140, (double)bt_ScriptHelp.ActualHeight));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1883,7 +1884,7 @@ namespace BELRELIO.PowerForms
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.RootVisual).ActualWidth - offset.X, offset.Y);
+				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Script Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#SCRIPTS", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });

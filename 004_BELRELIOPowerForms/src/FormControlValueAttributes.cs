@@ -3,7 +3,6 @@ using System.Windows;
 using System.Windows.Controls;
 
 using BELRELIO.PowerForms.Lib;
-using BELRELIO.PowerForms.Resources;
 
 namespace BELRELIO.PowerForms
 {

@@ -675,10 +675,10 @@ DialogWindow.ShowErrorMessageBox(help, "", "Help", false);
             };
             // The editor dialog is 20 px smaller than the host in each direction and centred. For
             // example, a 1000x700 host gives a 980x680 dialog at (10,10).
-            Size s = new Size(Application.Current.Host.Content.ActualWidth - 20, Application.Current.Host.Content.ActualHeight - 20);
+            Size s = new Size(Application.Current.MainWindow.ActualWidth - 20, Application.Current.MainWindow.ActualHeight - 20);
 
-            Point p = new Point(Application.Current.Host.Content.ActualWidth / 2 - s.Width / 2,
-                                Application.Current.Host.Content.ActualHeight / 2 - s.Height / 2);
+            Point p = new Point(Application.Current.MainWindow.ActualWidth / 2 - s.Width / 2,
+                                Application.Current.MainWindow.ActualHeight / 2 - s.Height / 2);
 
             window.Init(editor, "Edit Value", p, s);
             window.ShowDialog(null);

@@ -10,6 +10,7 @@ using System.Windows.Media;
 using System.Windows.Media.Animation;
 using BELRELIO.PowerForms.Core;
 using BELRELIO.PowerForms.Lib;
+using WSData = BELRELIO.PowerForms.Lib.WSData;
 using System.Windows.Browser;
 
 namespace BELRELIO.PowerForms

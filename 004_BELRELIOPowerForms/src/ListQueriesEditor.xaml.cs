@@ -12,6 +12,8 @@ using System.Windows.Media.Animation;
 using BELRELIO.PowerForms.Core;
 using BELRELIO.PowerForms.Lib;
 using BELRELIO.PowerForms.Lib.WSListInfo;
+using List = BELRELIO.PowerForms.Lib.WSListInfo.List;
+using ListView = BELRELIO.PowerForms.Lib.WSListInfo.ListView;
 using BELRELIO.PowerForms.Controls;
 
 namespace BELRELIO.PowerForms
@@ -664,7 +666,7 @@ namespace BELRELIO.PowerForms
             DialogWindow designer = new DialogWindow();
             designer.FontFamily = this.FontFamily;
             Size size = new Size(330, 360);
-            Point pos = new Point(((Application.Current.Host.Content.ActualWidth / 2) - (size.Width / 2)), ((Application.Current.Host.Content.ActualHeight / 2) - (size.Height / 2)));
+            Point pos = new Point(((Application.Current.MainWindow.ActualWidth / 2) - (size.Width / 2)), ((Application.Current.MainWindow.ActualHeight / 2) - (size.Height / 2)));
             designer.Init(ctrl, "Setup Criteria", pos, size);
             // Setting the text does not call ApplyValues while the dialog is open, so TextChanged
             // is invoked by hand to store the new criteria before the label is rebuilt from
@@ -745,7 +747,7 @@ namespace BELRELIO.PowerForms
             DialogWindow designer = new DialogWindow();
             designer.FontFamily = this.FontFamily;
             Size size = new Size(330, 360);
-            Point pos = new Point(((Application.Current.Host.Content.ActualWidth / 2) - (size.Width / 2)), ((Application.Current.Host.Content.ActualHeight / 2) - (size.Height / 2)));
+            Point pos = new Point(((Application.Current.MainWindow.ActualWidth / 2) - (size.Width / 2)), ((Application.Current.MainWindow.ActualHeight / 2) - (size.Height / 2)));
             designer.Init(ctrl, "Setup Attributes", pos, size);
             ctrl.OKClicked += (s3, e3) =>
             {
@@ -783,7 +785,7 @@ namespace BELRELIO.PowerForms
             DialogWindow designer = new DialogWindow();
             designer.FontFamily = this.FontFamily;
             Size size = new Size(300, 330);
-            Point pos = new Point(Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            Point pos = new Point(Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
             designer.Init(ctrl, "Setup Attribute Headers", pos, size);
             ctrl.OKClicked += (s2, e2) =>
             {

@@ -1,12 +1,10 @@
 namespace BELRELIO.PowerForms
 {
     using BELRELIO.PowerForms.Core;
-    using BELRELIO.PowerForms.Logic;
     using System;
     using System.Collections.Generic;
     using System.ComponentModel;
     using System.Linq;
-    using System.Runtime.InteropServices.Automation;
     using System.Windows;
     using System.Windows.Controls;
     using System.Windows.Documents;
@@ -36,7 +34,7 @@ namespace BELRELIO.PowerForms
             InitializeComponent();
         }
 
-        public void Init(BELRELIO.PowerForms.Core.FormTemplate template)
+        public void Init(FormTemplate template)
         {
             FormTemplate = template;
             // Calling Init again replaces the list instead of appending, so rows are not carried

@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Linq;
 using BELRELIO.PowerForms.Lib;
-using BELRELIO.PowerForms.Lib.Contract;
 
 namespace BELRELIO.PowerForms
 {

@@ -255,7 +255,7 @@ namespace BELRELIO.PowerForms
             Size s = new Size(330, 360);
             // Centres a 330 by 360 dialog on the host; on an 800 by 600 host this gives (235,
             // 120).
-            Point p = new Point(Application.Current.Host.Content.ActualWidth / 2 - s.Width / 2 , Application.Current.Host.Content.ActualHeight / 2 - s.Height / 2 );
+            Point p = new Point(Application.Current.MainWindow.ActualWidth / 2 - s.Width / 2 , Application.Current.MainWindow.ActualHeight / 2 - s.Height / 2 );
             dialog.Init(d, "Setup Parameters", p, s);
             d.OKClicked += (s3, e3) =>
             {
@@ -314,7 +314,7 @@ namespace BELRELIO.PowerForms
             p.Children.Add(bt);
             Size s = new Size(350, 450);
             // Same centring as the parameter dialog, for a 350 by 450 box.
-            Point s2 = new Point(Application.Current.Host.Content.ActualWidth / 2 - s.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - s.Height / 2);
+            Point s2 = new Point(Application.Current.MainWindow.ActualWidth / 2 - s.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - s.Height / 2);
             dialog.Init(p, "SQL Script Sample", s2, s);
             dialog.ShowDialog(null);
         }

@@ -37,7 +37,7 @@ namespace BELRELIO.PowerForms
                 return;
 
             // Not interested in programmatic changes (ie check if focus is on us or not)
-            if (!(sender is UIElement) || FocusManager.GetFocusedElement() != sender)
+            if (!(sender is UIElement) || Keyboard.FocusedElement != sender)
                 return;
 
             ApplyChanges();
@@ -214,7 +214,7 @@ namespace BELRELIO.PowerForms
             var size = new Size(300, 330);
             // Centres the dialog in the host. On a 1000×800 host, the 300×330 window is placed at
             // (350, 235).
-            var point = new Point(Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            var point = new Point(Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
             win.Init(dia, "Setup Column Widths", point, size);
             dia.OKClicked += (s2, e2) =>
             {

@@ -69,7 +69,7 @@ namespace BELRELIO.PowerForms
                     // Clicking a group button rebuilds the whole panel for that group. The opacity
                     // storyboard then fades the new rows in from 0 to 1 over 0.3 s.
                     FixToolbox(_g.Tag);
-                    story_Opacity.Begin();
+                    ((Storyboard)Resources["story_Opacity"]).Begin(this);
                 };
                 GroupButtons.Children.Add(b);
             }
@@ -202,7 +202,7 @@ namespace BELRELIO.PowerForms
             g.Children.Add(b2);
             g.Children.Add(editor);
             Size size = new Size(380, 360);
-            Point pointStart = new Point(Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            Point pointStart = new Point(Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
             w.Init(g, "Control Properties : " + fc.Name, pointStart, size);
             w.ShowDialog(null);
         }

@@ -26,6 +26,7 @@ namespace BELRELIO.PowerForms
                 u = new Uri(LibrarySettings.WebServicesUrl + "/xap/Toolbox.xml?x=" + Guid.NewGuid().ToString(), UriKind.Absolute);
 
             WebClient web = new WebClient();
+            web.BaseAddress = App.Source;
             web.DownloadStringCompleted += new DownloadStringCompletedEventHandler(client_DownloadStringCompleted);
             web.DownloadStringAsync(u);
         }

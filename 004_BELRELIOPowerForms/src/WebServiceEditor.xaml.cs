@@ -253,7 +253,7 @@ namespace BELRELIO.PowerForms
             form.Init(msg);
 
             var size = new Size(350, 450);
-            var pos = new Point(System.Windows.Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            var pos = new Point(System.Windows.Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
             window.Init(form, "Web Service Response", pos, size);
             // After the response dialog closes, the response is parsed to suggest an XPath and
             // attribute list. Any parse failure is swallowed, so a non-XML response simply
@@ -374,7 +374,7 @@ namespace BELRELIO.PowerForms
             // ReSharper disable once RedundantThisQualifier
             window.FontFamily = this.FontFamily;
             var size = new Size(330, 360);
-            var pos = new Point(System.Windows.Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            var pos = new Point(System.Windows.Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
 
             window.Init(f, "Setup Parameters", pos, size);
             f.OKClicked +=
@@ -444,7 +444,7 @@ namespace BELRELIO.PowerForms
             // ReSharper disable once RedundantThisQualifier
             window.FontFamily = this.FontFamily;
             var size = new Size(330, 360);
-            var pos = new Point(System.Windows.Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            var pos = new Point(System.Windows.Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
             window.Init(f, "Setup Headers", pos, size);
             f.OKClicked +=
                 (s3, e3) =>
@@ -491,7 +491,7 @@ namespace BELRELIO.PowerForms
                         form.Init(e2.Result);
 
                         var size = new Size(350, 450);
-                        var pos = new Point(System.Windows.Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+                        var pos = new Point(System.Windows.Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
                         window.Init(form, "WSDL", pos, size);
                         window.ShowDialog();
                     };
@@ -510,7 +510,7 @@ namespace BELRELIO.PowerForms
             // ReSharper disable once RedundantThisQualifier
             window.FontFamily = this.FontFamily;
             var size = new Size(330, 360);
-            var pos = new Point(System.Windows.Application.Current.Host.Content.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.Host.Content.ActualHeight / 2 - size.Height / 2);
+            var pos = new Point(System.Windows.Application.Current.MainWindow.ActualWidth / 2 - size.Width / 2, System.Windows.Application.Current.MainWindow.ActualHeight / 2 - size.Height / 2);
 
             window.Init(f, "Manage Stored Credentials", pos, size);
             f.SelectClicked +=

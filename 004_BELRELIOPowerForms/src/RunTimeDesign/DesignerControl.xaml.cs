@@ -270,7 +270,7 @@ namespace BELRELIO.PowerForms.RunTimeDesign
             }
             else
             {
-                story_ColspanButtonsShow.Begin();
+                ((System.Windows.Media.Animation.Storyboard)Resources["story_ColspanButtonsShow"]).Begin(this);
             }
         }
 
@@ -284,7 +284,7 @@ namespace BELRELIO.PowerForms.RunTimeDesign
             }
             else
             {
-                story_ColspanButtonsHide.Begin();
+                ((System.Windows.Media.Animation.Storyboard)Resources["story_ColspanButtonsHide"]).Begin(this);
             }
         }
 

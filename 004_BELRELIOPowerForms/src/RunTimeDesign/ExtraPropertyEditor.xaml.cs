@@ -252,10 +252,10 @@ namespace BELRELIO.PowerForms.RunTimeDesign
 
             // The dialog fills the host area minus 20 pixels, centred, i.e. 10 pixels on each
             // side.
-            double sW = Application.Current.Host.Content.ActualWidth - 20;
-            double sH = Application.Current.Host.Content.ActualHeight - 20;
+            double sW = Application.Current.MainWindow.ActualWidth - 20;
+            double sH = Application.Current.MainWindow.ActualHeight - 20;
             Size window = new Size(sW, sH);
-            Point startpos = new Point(Application.Current.Host.Content.ActualWidth / 2 - sW / 2, Application.Current.Host.Content.ActualHeight / 2 - sH / 2);
+            Point startpos = new Point(Application.Current.MainWindow.ActualWidth / 2 - sW / 2, Application.Current.MainWindow.ActualHeight / 2 - sH / 2);
             dw.Init(textEdit, "Edit Value", startpos, window);
             dw.ShowDialog();
         }
