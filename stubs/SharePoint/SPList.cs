@@ -241,19 +241,19 @@ namespace Microsoft.SharePoint
 
         public string StaticName { get { return FarmStore.Attr(Definition, "StaticName", InternalName); } }
 
-        public string Title { get { return FarmStore.Attr(Definition, "DisplayName", InternalName); } }
+        public string Title { get { return FarmStore.Attr(Definition, "DisplayName", InternalName); } set { Definition.SetAttributeValue("DisplayName", value); } }
 
         public string Description { get { return FarmStore.Attr(Definition, "Description"); } }
 
         public string Group { get { return FarmStore.Attr(Definition, "Group"); } }
 
-        public string DefaultValue { get { return Definition.Element("Default") == null ? null : Definition.Element("Default").Value; } }
+        public string DefaultValue { get { return Definition.Element("Default") == null ? null : Definition.Element("Default").Value; } set { Definition.SetElementValue("Default", value); } }
 
         public bool Hidden { get { return Flag("Hidden"); } }
 
         public bool ReadOnlyField { get { return Flag("ReadOnly"); } }
 
-        public bool Required { get { return Flag("Required"); } }
+        public bool Required { get { return Flag("Required"); } set { Definition.SetAttributeValue("Required", value ? "TRUE" : "FALSE"); } }
 
         public bool? ShowInNewForm
         {
@@ -271,6 +271,7 @@ namespace Microsoft.SharePoint
                 if (type == "UserMulti") return SPFieldType.User;
                 return Enum.TryParse(type, out SPFieldType parsed) ? parsed : SPFieldType.Invalid;
             }
+            set { Definition.SetAttributeValue("Type", value.ToString()); }
         }
 
         public string SchemaXml { get { return Definition.ToString(SaveOptions.DisableFormatting); } }
@@ -286,7 +287,9 @@ namespace Microsoft.SharePoint
         {
             get
             {
-                var choices = new System.Collections.Specialized.StringCollection();
+                if (choices != null)
+                    return choices;
+                choices = new System.Collections.Specialized.StringCollection();
                 choices.AddRange(Definition.Descendants("CHOICE").Select(c => c.Value).ToArray());
                 return choices;
             }
@@ -316,11 +319,12 @@ namespace Microsoft.SharePoint
     {
         internal SPFieldMultiLineText(XElement definition, SPList list) : base(definition, list) { }
 
-        public bool RichText { get { return Flag("RichText"); } }
+        public bool RichText { get { return Flag("RichText"); } set { Definition.SetAttributeValue("RichText", value ? "TRUE" : "FALSE"); } }
 
         public SPRichTextMode RichTextMode
         {
             get { return Enum.TryParse(FarmStore.Attr(Definition, "RichTextMode"), out SPRichTextMode mode) ? mode : SPRichTextMode.Compatible; }
+            set { Definition.SetAttributeValue("RichTextMode", value.ToString()); }
         }
 
         public bool AppendOnly { get { return Flag("AppendOnly"); } }
@@ -333,7 +337,7 @@ namespace Microsoft.SharePoint
         /// <summary>The id (or, as the farm file may give it, the title) of the list looked up.</summary>
         public string LookupList { get { return FarmStore.Attr(Definition, "List"); } }
 
-        public string LookupField { get { return FarmStore.Attr(Definition, "ShowField", "Title"); } }
+        public string LookupField { get { return FarmStore.Attr(Definition, "ShowField", "Title"); } set { Definition.SetAttributeValue("ShowField", value); } }
 
         public bool AllowMultipleValues { get { return Flag("Mult") || TypeAsString.EndsWith("Multi"); } }
     }
@@ -554,7 +558,7 @@ namespace Microsoft.SharePoint
 
         public SPViewFieldCollection ViewFields
         {
-            get { return new SPViewFieldCollection(definition.Elements("ViewFields").Elements("FieldRef").Select(f => FarmStore.Attr(f, "Name"))); }
+            get { return viewFields ?? (viewFields = new SPViewFieldCollection(definition.Elements("ViewFields").Elements("FieldRef").Select(f => FarmStore.Attr(f, "Name")))); }
         }
 
         public uint RowLimit { get { return uint.Parse(definition.Element("RowLimit") == null ? "0" : definition.Element("RowLimit").Value); } }
