@@ -37,7 +37,8 @@ namespace BELRELIO.PowerWebForms.Tests
         }
 
         /// <param name="listsXml">List elements for the root web, in the farm file's form.</param>
-        public ServedFarm(string listsXml = "", Action<XElement> edit = null)
+        /// <param name="webConfig">When given, edits the server's web.config served in the test's web root.</param>
+        public ServedFarm(string listsXml = "", Action<XElement> edit = null, Action<XElement> webConfig = null)
         {
             Directory.CreateDirectory(Folder);
             var listener = new TcpListener(IPAddress.Loopback, 0);
@@ -53,8 +54,23 @@ namespace BELRELIO.PowerWebForms.Tests
             edit?.Invoke(farm);
             FarmFile = Path.Combine(Folder, "farm.xml");
             farm.Save(FarmFile);
+            if (webConfig != null)
+            {
+                // a server source folder of the test's own: the edited web.config beside a copy of the server's Layouts
+                string source = Path.Combine(RepositoryRoot, "003_BELRELIOPowerWebForms/src");
+                serverSource = Path.Combine(Folder, "src");
+                Directory.CreateDirectory(serverSource);
+                XElement config = XElement.Load(Path.Combine(source, "web.config"));
+                webConfig(config);
+                config.Save(Path.Combine(serverSource, "web.config"));
+                Process.Start("cp", "-r \"" + Path.Combine(source, "Layouts") + "\" \"" + Path.Combine(serverSource, "Layouts") + "\"").WaitForExit();
+                buildDirectory = Path.Combine(source, "bin/Debug/net48");
+            }
             Serve("start");
         }
+
+        private readonly string serverSource;
+        private readonly string buildDirectory;
 
         private void Serve(string mode)
         {
@@ -68,6 +84,11 @@ namespace BELRELIO.PowerWebForms.Tests
             start.EnvironmentVariables["PORT"] = port.ToString();
             start.EnvironmentVariables["WEB_ROOT"] = Path.Combine(Folder, "root");
             start.EnvironmentVariables["SHAREPOINT_FARM"] = FarmFile;
+            if (serverSource != null)
+            {
+                start.EnvironmentVariables["SERVER_SRC"] = serverSource;
+                start.EnvironmentVariables["BUILD_DIR"] = buildDirectory;
+            }
             using (Process process = Process.Start(start))
             {
                 string output = process.StandardOutput.ReadToEnd() + process.StandardError.ReadToEnd();
@@ -106,6 +127,33 @@ namespace BELRELIO.PowerWebForms.Tests
             using (Stream stream = request.GetRequestStream())
                 stream.Write(bytes, 0, bytes.Length);
             return Read(request);
+        }
+
+        /// <summary>A POST with extra headers, each "Name: value".</summary>
+        public string Send(string path, string contentType, byte[] body, params string[] headers)
+        {
+            var request = (HttpWebRequest)WebRequest.Create(Url + path);
+            request.Method = "POST";
+            request.ContentType = contentType;
+            foreach (string header in headers)
+                request.Headers[header.Substring(0, header.IndexOf(':'))] = header.Substring(header.IndexOf(':') + 1).Trim();
+            using (Stream stream = request.GetRequestStream())
+                stream.Write(body, 0, body.Length);
+            return Read(request);
+        }
+
+        /// <summary>A multipart/form-data post of form fields (name, value pairs) and files (field name, file name, text).</summary>
+        public string PostForm(string path, string[] fields, params string[] files)
+        {
+            string boundary = "----served" + Guid.NewGuid().ToString("N");
+            var body = new StringBuilder();
+            for (int i = 0; i < fields.Length; i += 2)
+                body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"" + fields[i] + "\"\r\n\r\n" + fields[i + 1] + "\r\n");
+            for (int i = 0; i < files.Length; i += 3)
+                body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"" + files[i] + "\"; filename=\"" + files[i + 1] + "\"\r\n"
+                    + "Content-Type: application/octet-stream\r\n\r\n" + files[i + 2] + "\r\n");
+            body.Append("--" + boundary + "--\r\n");
+            return Send(path, "multipart/form-data; boundary=" + boundary, Encoding.UTF8.GetBytes(body.ToString()));
         }
 
         public string Get(string path)

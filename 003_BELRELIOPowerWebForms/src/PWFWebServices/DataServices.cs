@@ -10,7 +10,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.33440")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Web.Services.WebServiceBindingAttribute(Name="DataServicesSoap", Namespace="http://formdata.example/")]
+    [System.Web.Services.WebServiceBindingAttribute(Name="DataServicesSoap", Namespace="http://forms-services.example/")]
     [System.Xml.Serialization.XmlIncludeAttribute(typeof(FormControl[]))]
     public class DataServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
@@ -187,7 +187,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
         
         public event GetDashboardDesignCompletedEventHandler GetDashboardDesignCompleted;
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadRecord", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadRecord", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult LoadRecord(string ListUrl, string ListIdOrName, string ID, int versionNo) {
             object[] results = this.Invoke("LoadRecord", new object[] {
                         ListUrl,
@@ -219,7 +219,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadRecordAttachments", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadRecordAttachments", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public AttachmentsResult LoadRecordAttachments(string ListUrl, string ListIdOrName, string ID) {
             object[] results = this.Invoke("LoadRecordAttachments", new object[] {
                         ListUrl,
@@ -249,7 +249,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/AddRecordAttachment", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/AddRecordAttachment", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public VoidResult AddRecordAttachment(string ListUrl, string ListIdOrName, string ID, [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")] byte[] data, string filename) {
             object[] results = this.Invoke("AddRecordAttachment", new object[] {
                         ListUrl,
@@ -283,7 +283,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetFieldValueHistory", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetFieldValueHistory", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemValueHistory[] GetFieldValueHistory(string ListUrl, string ListIdOrName, string ID, string fieldName, int count, bool dateDescending) {
             object[] results = this.Invoke("GetFieldValueHistory", new object[] {
                         ListUrl,
@@ -319,7 +319,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadRecordHistory", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadRecordHistory", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult LoadRecordHistory(string ListUrl, string ListIdOrName, string ID, string[] fieldNames, int count, bool dateDescending) {
             object[] results = this.Invoke("LoadRecordHistory", new object[] {
                         ListUrl,
@@ -355,7 +355,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadAll", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadAll", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult LoadAll(string ListUrl, string ListIdOrName, string viewIdOrName, string sortField, bool sortAscending) {
             object[] results = this.Invoke("LoadAll", new object[] {
                         ListUrl,
@@ -389,7 +389,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadAggregated", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadAggregated", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult LoadAggregated(string ListUrl, string ListIdOrName, SearchSpec[] Specs, string[] GroupByFields, string[] SummaryFields, string viewIdOrName, string sortField, bool sortAscending) {
             object[] results = this.Invoke("LoadAggregated", new object[] {
                         ListUrl,
@@ -429,7 +429,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadCountByFieldNameAndValue", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadCountByFieldNameAndValue", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult LoadCountByFieldNameAndValue(string ListUrl, string ListIdOrName, SearchSpec[] Specs, string[] GroupByFields, string viewIdOrName, string sortField, bool sortAscending) {
             object[] results = this.Invoke("LoadCountByFieldNameAndValue", new object[] {
                         ListUrl,
@@ -467,7 +467,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadUserProfiles", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadUserProfiles", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult LoadUserProfiles(string SiteUrl, SearchSpec[] Specs, string[] FieldNames) {
             object[] results = this.Invoke("LoadUserProfiles", new object[] {
                         SiteUrl,
@@ -497,7 +497,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/LoadUserProfile", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/LoadUserProfile", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult LoadUserProfile(string SiteUrl, string AccountName, string UserID) {
             object[] results = this.Invoke("LoadUserProfile", new object[] {
                         SiteUrl,
@@ -527,7 +527,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/CopyFile", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/CopyFile", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult CopyFile(string sourceUrl, string sourceList, string docID, string targetUrl, string targetList, string targetFolder, string targetFileName, ListItem attributes, bool overwrite) {
             object[] results = this.Invoke("CopyFile", new object[] {
                         sourceUrl,
@@ -569,7 +569,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/CopyListItemWithAttachmentsToAnotherFarmSite", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/CopyListItemWithAttachmentsToAnotherFarmSite", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult CopyListItemWithAttachmentsToAnotherFarmSite(string sourceUrl, string sourceList, string itemID, string targetUrl, string targetList, ListItem attributes, string matchingFieldName, string matchingFieldValue, string credentialsName) {
             object[] results = this.Invoke("CopyListItemWithAttachmentsToAnotherFarmSite", new object[] {
                         sourceUrl,
@@ -611,7 +611,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/DeleteAttachment", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/DeleteAttachment", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public BoolResult DeleteAttachment(string sourceUrl, string sourceList, string itemID, string filename) {
             object[] results = this.Invoke("DeleteAttachment", new object[] {
                         sourceUrl,
@@ -643,7 +643,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/CopyFileToAnotherFarmSite", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/CopyFileToAnotherFarmSite", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult CopyFileToAnotherFarmSite(string sourceUrl, string sourceList, string docID, string targetUrl, string targetList, string targetFolder, string targetFileName, ListItem attributes, bool overwrite, string credentialsName) {
             object[] results = this.Invoke("CopyFileToAnotherFarmSite", new object[] {
                         sourceUrl,
@@ -687,7 +687,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/Load", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/Load", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult Load(string ListUrl, string ListIdOrName, SearchSpec[] Specs, string[] FieldNames, string viewIdOrName, string sortField, bool sortAscending, int rowLimit) {
             object[] results = this.Invoke("Load", new object[] {
                         ListUrl,
@@ -727,7 +727,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/InsertRecord", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/InsertRecord", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult InsertRecord(string ListUrl, string ListIdOrName, ListItem Item, string FolderName, string fsObjectType) {
             object[] results = this.Invoke("InsertRecord", new object[] {
                         ListUrl,
@@ -761,7 +761,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/UpdateRecord", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/UpdateRecord", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult UpdateRecord(string ListUrl, string ListIdOrName, ListItem Item) {
             object[] results = this.Invoke("UpdateRecord", new object[] {
                         ListUrl,
@@ -791,7 +791,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/DeleteRecords", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/DeleteRecords", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public VoidResult DeleteRecords(string ListUrl, string ListIdOrName, SearchSpec[] Specs, string viewIdOrName, string sortField, bool sortAscending, int MaxCount) {
             object[] results = this.Invoke("DeleteRecords", new object[] {
                         ListUrl,
@@ -829,7 +829,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/DeleteRecord", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/DeleteRecord", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public VoidResult DeleteRecord(string ListUrl, string ListIdOrName, ListItem Item) {
             object[] results = this.Invoke("DeleteRecord", new object[] {
                         ListUrl,
@@ -859,7 +859,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/UpdateBatch", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/UpdateBatch", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult[] UpdateBatch(DataCommand[] commands, bool continueOnError) {
             object[] results = this.Invoke("UpdateBatch", new object[] {
                         commands,
@@ -887,7 +887,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/UploadInDocumentLibrary", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/UploadInDocumentLibrary", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemResult UploadInDocumentLibrary(string siteUrl, string listIdOrName, string folderName, string fileName, [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")] byte[] contents, ListItem attributes, bool overwrite) {
             object[] results = this.Invoke("UploadInDocumentLibrary", new object[] {
                         siteUrl,
@@ -925,7 +925,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetTermsByTermSet", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetTermsByTermSet", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult GetTermsByTermSet(string siteUrl, string termStoreName, string termSetIdOrName, string anchorId, string termString, int maxTerms, bool exactMatch, bool onlyTermsAvailableForTagging) {
             object[] results = this.Invoke("GetTermsByTermSet", new object[] {
                         siteUrl,
@@ -965,7 +965,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetAllTerms", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetAllTerms", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult GetAllTerms(string siteUrl, string termStoreName, string termString, int maxTerms, bool exactMatch, bool onlyTermsAvailableForTagging) {
             object[] results = this.Invoke("GetAllTerms", new object[] {
                         siteUrl,
@@ -1001,7 +1001,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetBDCData", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetBDCData", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult GetBDCData(string BDCApplication, string BDCEntity, string EntityNamespace) {
             object[] results = this.Invoke("GetBDCData", new object[] {
                         BDCApplication,
@@ -1031,7 +1031,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetWebServiceData", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetWebServiceData", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public ListItemCollectionResult GetWebServiceData(WebServiceCall query) {
             object[] results = this.Invoke("GetWebServiceData", new object[] {
                         query});
@@ -1057,7 +1057,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetWebServiceDataInJSON", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetWebServiceDataInJSON", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public JsonSerializedResult GetWebServiceDataInJSON(WebServiceCall query) {
             object[] results = this.Invoke("GetWebServiceDataInJSON", new object[] {
                         query});
@@ -1083,7 +1083,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/StoreCredentials", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/StoreCredentials", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public BoolResult StoreCredentials(string url, string name, string username, string password, string domain) {
             object[] results = this.Invoke("StoreCredentials", new object[] {
                         url,
@@ -1117,7 +1117,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetStoredCredentials", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetStoredCredentials", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public StringArrayResult GetStoredCredentials(string url) {
             object[] results = this.Invoke("GetStoredCredentials", new object[] {
                         url});
@@ -1143,7 +1143,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetFormDesign", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetFormDesign", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public FormTemplateResult GetFormDesign(string confListUrl, string confListName, string url, string listName, string contentType, string id, string customizationId, string parentListName, bool viewMode) {
             object[] results = this.Invoke("GetFormDesign", new object[] {
                         confListUrl,
@@ -1185,7 +1185,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetAllCustomizations", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetAllCustomizations", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public AllCustomizationsResult GetAllCustomizations(string confListUrl, string confListName, string url, string listName, string contentType) {
             object[] results = this.Invoke("GetAllCustomizations", new object[] {
                         confListUrl,
@@ -1219,7 +1219,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/ParseFormTemplate", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/ParseFormTemplate", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public FormTemplateResult ParseFormTemplate(string xml) {
             object[] results = this.Invoke("ParseFormTemplate", new object[] {
                         xml});
@@ -1245,7 +1245,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/SaveFormDesign", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/SaveFormDesign", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public FormTemplateResult SaveFormDesign(string confListUrl, string confListName, FormTemplate template) {
             object[] results = this.Invoke("SaveFormDesign", new object[] {
                         confListUrl,
@@ -1275,7 +1275,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetFormDesignXML", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetFormDesignXML", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public StringResult GetFormDesignXML(FormTemplate template) {
             object[] results = this.Invoke("GetFormDesignXML", new object[] {
                         template});
@@ -1301,7 +1301,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
             }
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://formdata.example/GetDashboardDesign", RequestNamespace="http://formdata.example/", ResponseNamespace="http://formdata.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://forms-services.example/GetDashboardDesign", RequestNamespace="http://forms-services.example/", ResponseNamespace="http://forms-services.example/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public FormTemplateResult GetDashboardDesign(string confListUrl, string confListName, string name) {
             object[] results = this.Invoke("GetDashboardDesign", new object[] {
                         confListUrl,

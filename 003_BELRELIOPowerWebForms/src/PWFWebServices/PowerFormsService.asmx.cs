@@ -10,7 +10,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	/// or XmlSerializer will not bind the elements.
 	/// </summary>
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class WebServiceCall
 	{ 
 		public string Name { get; set; }
@@ -36,7 +36,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 
 
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class FormTemplateResult
 	{
 		public FormTemplate Template { get; set; }
@@ -44,7 +44,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	}
 
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class StringArrayResult
 	{
 		public string[] Result { get; set; }
@@ -52,7 +52,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	}
 
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class JsonSerializedResult
 	{
 		public string ErrorMessage { get; set; }
@@ -64,7 +64,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	/// passes serialization unchecked.
 	/// </summary>
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class DataCommand
 	{
 		public ListItem DataItem { get; set; }
@@ -79,7 +79,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	/// Success stays false when not set, so a reply with only ErrorMessage reads as failure.
 	/// </summary>
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class BoolResult
 	{
 		public bool Success { get; set; }
@@ -87,7 +87,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	}
 
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class CompressedResult
 	{
 		// Col1, Col2, ...
@@ -95,7 +95,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	}
 	
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class ListItemCollectionResult
 	{
 		public ListItem[] ListItems { get; set; }
@@ -108,14 +108,14 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	}
 
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class VoidResult
 	{
 		public string ErrorMessage { get; set; }
 	}
 
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class Attachment
 	{
 		public string Filename { get; set; }
@@ -123,7 +123,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
 	}
 	
 	[Serializable]
-	[XmlType(Namespace = "http://forms-vendor.example/")]
+	[XmlType(Namespace = "http://forms-services.example/")]
 	public class AttachmentsResult
 	{
 		public Attachment[] Attachments { get; set; }

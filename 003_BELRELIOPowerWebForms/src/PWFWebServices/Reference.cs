@@ -3,7 +3,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class ListItemResult {
         
         private string actionField;
@@ -44,7 +44,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class ListItem {
         
         private ListItemValue[] valuesField;
@@ -120,7 +120,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class ListItemValue {
         
         private string nameField;
@@ -152,7 +152,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class StringResult {
         
         private string resultField;
@@ -182,7 +182,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class ListCustomization {
         
         private int idField;
@@ -256,7 +256,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class AllCustomizationsResult {
         
         private string errorMessageField;
@@ -286,7 +286,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class ConfigurationProperty {
 
         private string nameField;
@@ -404,7 +404,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class FormControl {
 
         private object tagField;
@@ -1282,7 +1282,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class Field {
         
         private string descriptionField;
@@ -1635,7 +1635,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class BDCField {
         
         private string systemInstanceField;
@@ -1720,7 +1720,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices {
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-vendor.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://forms-services.example/")]
     public class SearchSpec {
         
         private bool leftParenthesisField;

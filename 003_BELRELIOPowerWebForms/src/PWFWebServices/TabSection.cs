@@ -7,7 +7,7 @@ namespace BELRELIO.PowerWebForms.PWFWebServices
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace = "http://forms.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace = "http://forms-services.example/")]
     public class TabSection
     {
 
