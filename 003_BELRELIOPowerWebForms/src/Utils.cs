@@ -35,7 +35,7 @@ namespace BELRELIO.PowerWebForms
     {
         #region Constants
 
-        internal static string KEY = "KEY_PLACEHOLDER";
+        internal static string KEY = "PowerWebFormsStoredCreds";
         static Version _ApplicationVersion = new Version("2.84.0.0");        
         public static Version ApplicationVersion
         {

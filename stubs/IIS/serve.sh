@@ -148,7 +148,12 @@ EOF
 export MONO_IOMAP=all
 
 start_processes() {
-    fastcgi-mono-server4 --applications="/:$WEB_ROOT" --socket=unix --filename="$SOCKET" \
+    # Mono's OleDb (not implemented) throws again from its finalizer, which would end the server: the server
+    # program's own config keeps an unhandled exception of a finalizer from doing so. A copy, since Mono reads
+    # the config beside the program it runs.
+    cp /usr/lib/mono/4.5/fastcgi-mono-server4.exe "$TMP_DIR/"
+    printf '<?xml version="1.0" encoding="utf-8"?>\n<configuration>\n\t<dllmap dll="fpm_helper" target="libfpm_helper.so"/>\n\t<runtime><legacyUnhandledExceptionPolicy enabled="true" /></runtime>\n</configuration>\n' > "$TMP_DIR/fastcgi-mono-server4.exe.config"
+    mono "$TMP_DIR/fastcgi-mono-server4.exe" --applications="/:$WEB_ROOT" --socket=unix --filename="$SOCKET" \
         --logfile="$TMP_DIR/fastcgi-mono.log" --loglevels=Standard < /dev/null &
     MONO_PID=$!
     nginx -p "$TMP_DIR" -c "$TMP_DIR/nginx.conf" < /dev/null &
