@@ -133,6 +133,13 @@ http {
             fastcgi_param SCRIPT_NAME /_layouts/\$2;
             fastcgi_param SCRIPT_FILENAME \$document_root/_layouts/\$2;
         }
+        # the host page answers under every site's path, as a list's form pages do
+        location ~ ^/(.+?)/WebPartHost\.aspx\$ {
+            fastcgi_pass unix:$SOCKET;
+            include $TMP_DIR/fastcgi.params;
+            fastcgi_param SCRIPT_NAME /WebPartHost.aspx;
+            fastcgi_param SCRIPT_FILENAME \$document_root/WebPartHost.aspx;
+        }
         location / {
             fastcgi_pass unix:$SOCKET;
             include $TMP_DIR/fastcgi.params;

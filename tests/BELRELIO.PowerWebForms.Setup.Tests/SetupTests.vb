@@ -30,9 +30,7 @@ Public Class SetupTests
     Environment.SetEnvironmentVariable("SHAREPOINT_HIVE", Path.Combine(folder, "hive"))
     Dim tools As String = Path.Combine(repository, "stubs", "tools")
     If Not Environment.GetEnvironmentVariable("PATH").StartsWith(tools) Then Environment.SetEnvironmentVariable("PATH", tools & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
-    If Not IO.File.Exists(Path.Combine(Application.StartupPath, "BELRELIO.PowerWebForms.SetupPackage.cab")) Then
-      IO.File.Copy(Path.Combine(bin, "BELRELIO.PowerWebForms.SetupPackage.cab"), Path.Combine(Application.StartupPath, "BELRELIO.PowerWebForms.SetupPackage.cab"))
-    End If
+    IO.File.Copy(Path.Combine(bin, "BELRELIO.PowerWebForms.SetupPackage.cab"), Path.Combine(Application.StartupPath, "BELRELIO.PowerWebForms.SetupPackage.cab"), True)
   End Sub
 
   Public Sub Dispose() Implements IDisposable.Dispose
