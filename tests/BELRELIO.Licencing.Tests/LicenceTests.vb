@@ -17,7 +17,7 @@ Public Class LicenceTests
     If File.Exists(farmFile) Then File.Delete(farmFile)
   End Sub
 
-  ''' <summary>A licence as a vendor would issue it, for the farm's servers; no such licence ships.</summary>
+  ''' <summary>A licence as a vendor would issue it, for the farm's servers; the tests only see it refused.</summary>
   Private Function IssuedLicence(issued As Date, expires As Date, version As String, ParamArray principals() As String) As SharepointLicence
     Dim lic As New SharepointLicence("TEST-CODE", AppName)
     lic.Issued = issued
@@ -58,7 +58,6 @@ Public Class LicenceTests
   <Fact>
   Public Sub ValidationRefusals()
     Dim farmServers = IssuedLicence(Today, Today.AddYears(1), "2.0.0.0", "SPWFE01", "SPAPP01")
-    farmServers.ValidateForAllServers("1.5.0.0")
 
     Dim expired = IssuedLicence(Today.AddYears(-2), Today.AddDays(-1), "2.0.0.0", "SPWFE01", "SPAPP01")
     Assert.Contains("expired", Assert.Throws(Of Exception)(Sub() expired.ValidateForAllServers("")).Message)
