@@ -17,21 +17,14 @@ Public Class DemoTests
   Private Const Demo As String = "PowerFormsDemoSiteHTML"
   Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "demo-test-" & Guid.NewGuid().ToString("N"))
   Private ReadOnly farmFile As String = Path.Combine(folder, "farm.xml")
-  Private ReadOnly repository As String = AppDomain.CurrentDomain.BaseDirectory
+  Private ReadOnly repository As String
   Private ReadOnly messages As New List(Of String)
   Private ReadOnly siteUrl As String
   Private ReadOnly port As Integer
   Private served As Boolean
 
   Public Sub New()
-    Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
-    Directory.CreateDirectory(Path.Combine(folder, "hive", "BIN"))
-    For Each file As String In {"stsadm.exe", "Microsoft.SharePoint.dll"}
-      IO.File.Copy(Path.Combine(bin, file), Path.Combine(folder, "hive", "BIN", file))
-    Next
-    While Not IO.File.Exists(Path.Combine(repository, "BELRELIO.PowerWebForms.sln"))
-      repository = Path.GetDirectoryName(repository.TrimEnd(Path.DirectorySeparatorChar))
-    End While
+    repository = SetupTests.Prepare(folder, farmFile)
     Dim listener As New TcpListener(IPAddress.Loopback, 0)
     listener.Start()
     port = CType(listener.LocalEndpoint, IPEndPoint).Port
@@ -40,12 +33,6 @@ Public Class DemoTests
     Dim seed = XElement.Load(Path.Combine(repository, "stubs", "SharePoint", "farm.xml"))
     seed.Descendants("WebApplication").First().SetAttributeValue("Url", siteUrl & "/")
     seed.Save(farmFile)
-    Environment.SetEnvironmentVariable("SHAREPOINT_FARM", farmFile)
-    Environment.SetEnvironmentVariable("SHAREPOINT_HIVE", Path.Combine(folder, "hive"))
-    Dim tools As String = Path.Combine(repository, "stubs", "tools")
-    If Not Environment.GetEnvironmentVariable("PATH").StartsWith(tools) Then Environment.SetEnvironmentVariable("PATH", tools & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
-    ' the package of this build, with the demo designs, where Form1 looks for it
-    IO.File.Copy(Path.Combine(bin, "BELRELIO.PowerWebForms.SetupPackage.cab"), Path.Combine(Application.StartupPath, "BELRELIO.PowerWebForms.SetupPackage.cab"), True)
   End Sub
 
   Public Sub Dispose() Implements IDisposable.Dispose

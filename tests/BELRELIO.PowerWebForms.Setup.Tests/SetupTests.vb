@@ -17,6 +17,12 @@ Public Class SetupTests
   Private ReadOnly closer As New Timer With {.Interval = 100}
 
   Public Sub New()
+    Prepare(folder, farmFile)
+  End Sub
+
+  ''' <summary>A hive with stsadm in its BIN, the farm and hive named for this process, the stand-in tools on PATH, and
+  ''' this build's package where Form1 looks for it. Returns the repository's folder.</summary>
+  Friend Shared Function Prepare(folder As String, farmFile As String) As String
     Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
     Directory.CreateDirectory(Path.Combine(folder, "hive", "BIN"))
     For Each file As String In {"stsadm.exe", "Microsoft.SharePoint.dll"}
@@ -24,14 +30,15 @@ Public Class SetupTests
     Next
     Dim repository As String = bin
     While Not IO.File.Exists(Path.Combine(repository, "BELRELIO.PowerWebForms.sln"))
-      repository = Path.GetDirectoryName(repository)
+      repository = Path.GetDirectoryName(repository.TrimEnd(Path.DirectorySeparatorChar))
     End While
     Environment.SetEnvironmentVariable("SHAREPOINT_FARM", farmFile)
     Environment.SetEnvironmentVariable("SHAREPOINT_HIVE", Path.Combine(folder, "hive"))
     Dim tools As String = Path.Combine(repository, "stubs", "tools")
     If Not Environment.GetEnvironmentVariable("PATH").StartsWith(tools) Then Environment.SetEnvironmentVariable("PATH", tools & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
     IO.File.Copy(Path.Combine(bin, "BELRELIO.PowerWebForms.SetupPackage.cab"), Path.Combine(Application.StartupPath, "BELRELIO.PowerWebForms.SetupPackage.cab"), True)
-  End Sub
+    Return repository
+  End Function
 
   Public Sub Dispose() Implements IDisposable.Dispose
     closer.Dispose()
