@@ -45,6 +45,16 @@ namespace BELRELIO.PowerForms
         }
 
         /// <summary>
+        /// The start the plug-in gave: creates the application and runs it; Startup's Args are the
+        /// command-line arguments.
+        /// </summary>
+        [STAThread]
+        public static void Main()
+        {
+            new App().Run();
+        }
+
+        /// <summary>
         /// Start parameters come as "name=value" arguments; one argument may also hold several,
         /// separated by commas, as in the plug-in's initParams.
         /// </summary>
