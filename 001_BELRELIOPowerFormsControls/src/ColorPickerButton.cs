@@ -141,8 +141,7 @@ namespace BELRELIO.PowerForms.Controls
 
         Point CalculateControlCoords(UIElement element)
         {
-            GeneralTransform transform = element.TransformToVisual(Application.Current.MainWindow);
-            Point coords = transform.Transform(new Point(0, 0));
+            Point coords = Application.Current.MainWindow.PointFromScreen(element.PointToScreen(new Point(0, 0)));
             // Offsets by this button's height to place the popup just below it.
             coords.Y += ActualHeight;
             return coords;

@@ -1761,14 +1761,13 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_LookupHelp.TransformToVisual(Application.Current.MainWindow);
 			// The help menu opens 140 pixels to the left of the button, just below it. In
 			// right-to-left layout, it is anchored at the button edge and mirrored against the
 			// root width.
-			Point offset = trans.Transform(new Point(-140, (double)bt_LookupHelp.ActualHeight));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_LookupHelp.PointToScreen(new Point(-140, (double)bt_LookupHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = trans.Transform(new Point(0, (double)bt_LookupHelp.ActualHeight));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_LookupHelp.PointToScreen(new Point(0, (double)bt_LookupHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1788,11 +1787,10 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_LayoutHelp.TransformToVisual(Application.Current.MainWindow);
-			Point offset = trans.Transform(new Point(-140, (double)bt_LayoutHelp.ActualHeight));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_LayoutHelp.PointToScreen(new Point(-140, (double)bt_LayoutHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = trans.Transform(new Point(0, (double)bt_LayoutHelp.ActualHeight));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_LayoutHelp.PointToScreen(new Point(0, (double)bt_LayoutHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1809,11 +1807,10 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_GeneralHelp.TransformToVisual(Application.Current.MainWindow);
-			Point offset = trans.Transform(new Point(-140, (double)bt_GeneralHelp.ActualHeight));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_GeneralHelp.PointToScreen(new Point(-140, (double)bt_GeneralHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = trans.Transform(new Point(0, (double)bt_GeneralHelp.ActualHeight));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_GeneralHelp.PointToScreen(new Point(0, (double)bt_GeneralHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1830,11 +1827,10 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_ValueHelp.TransformToVisual(Application.Current.MainWindow);
-			Point offset = trans.Transform(new Point(-140, (double)bt_ValueHelp.ActualHeight));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ValueHelp.PointToScreen(new Point(-140, (double)bt_ValueHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = trans.Transform(new Point(0, (double)bt_ValueHelp.ActualHeight));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_ValueHelp.PointToScreen(new Point(0, (double)bt_ValueHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1855,11 +1851,10 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_ExtraHelp.TransformToVisual(Application.Current.MainWindow);
-			Point offset = trans.Transform(new Point(-140, (double)bt_ExtraHelp.ActualHeight));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ExtraHelp.PointToScreen(new Point(-140, (double)bt_ExtraHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = trans.Transform(new Point(0, (double)bt_ExtraHelp.ActualHeight));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_ExtraHelp.PointToScreen(new Point(0, (double)bt_ExtraHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
@@ -1876,11 +1871,10 @@ namespace BELRELIO.PowerForms
 		{
 			var popup = new DialogWindow();
 
-			GeneralTransform trans = bt_ScriptHelp.TransformToVisual(Application.Current.MainWindow);
-			Point offset = trans.Transform(new Point(-140, (double)bt_ScriptHelp.ActualHeight));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ScriptHelp.PointToScreen(new Point(-140, (double)bt_ScriptHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = trans.Transform(new Point(0, (double)bt_ScriptHelp.ActualHeight));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_ScriptHelp.PointToScreen(new Point(0, (double)bt_ScriptHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
