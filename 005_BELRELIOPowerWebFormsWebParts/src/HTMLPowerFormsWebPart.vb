@@ -171,7 +171,7 @@ Imports System.Web
             End If
 
             Dim _pf_RootSiteCollectionURL As String = SPContext.Current.Site.Url
-            Dim _pf_XAPLocation As String = SPContext.Current.Site.Url + "/BELRELIO PowerForms Binaries/BELRELIO.PowerWebFormsxap"
+            Dim _pf_XAPLocation As String = SPContext.Current.Site.Url + "/BELRELIO PowerForms Binaries/BELRELIO.PowerWebForms.Designer.xap"
             ' An empty ListSiteURL means the list lives in the current web.
             Dim _pf_ListSiteURL As String = IIf(String.IsNullOrEmpty(Me.ListSiteURL), SPContext.Current.Web.Url, Me.ListSiteURL).ToString()
             Dim _pf_ProductVersion As String = BELRELIO.PowerWebForms.Utils.ApplicationVersion.ToString()

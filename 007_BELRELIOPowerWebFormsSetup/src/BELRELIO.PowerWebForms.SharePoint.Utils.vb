@@ -51,7 +51,7 @@ Module Utils
       Case SharepointFormType.NewForm
         actionName = "RegisterNew"
     End Select
-    Dim registerRequest = CType(System.Net.HttpWebRequest.Create(_Web.Url & "/_layouts/BELRELIO/RegisterPowerFormsPage.aspx?action=" & actionName & "&IsHTML=True&listId=" & listId & "&Source=" & _Web.Site.Url & "&ContentTypeName=item"), System.Net.HttpWebRequest)
+    Dim registerRequest = CType(System.Net.HttpWebRequest.Create(_Web.Url & "/_layouts/BELRELIO/PowerWebForms/RegisterPowerWebFormsPage.aspx?action=" & actionName & "&IsHTML=True&listId=" & listId & "&Source=" & _Web.Site.Url & "&ContentTypeName=item"), System.Net.HttpWebRequest)
     ' The request runs as the current Windows user.
     registerRequest.Credentials = CredentialCache.DefaultCredentials
     registerRequest.UnsafeAuthenticatedConnectionSharing = True

@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Stand-in for IIS (the web server SharePoint runs in): assembles a web root from the server's (003)
-# build output and serves it with fastcgi-mono-server4 behind nginx on 127.0.0.1.
+# build output, or from an installed farm, and serves it with fastcgi-mono-server4 behind nginx on 127.0.0.1.
+# An .aspx address that is no file is a list's form page: pages/WebPartHost.aspx answers it.
 #
 # Usage: stubs/IIS/serve.sh [run|start|stop|assemble] [BUILD_DIR]
 #   run       assemble the web root and serve in the foreground until Ctrl+C (the default)
@@ -13,6 +14,9 @@
 #   BUILD_DIR        the server's build output (default 003_BELRELIOPowerWebForms/src/bin/Debug/net48)
 #   SERVER_SRC       the server's source folder holding web.config and Layouts/ (default 003_BELRELIOPowerWebForms/src)
 #   SHAREPOINT_FARM, SHAREPOINT_HIVE   passed through to the Mono process
+#   INSTALLED=1      serve the farm as the setup installed it instead: the web.config of its web application at PORT
+#                    (VirtualDirectories/PORT beside the farm file), the assemblies of the hive's GAC (where solutions
+#                    deploy) with its BIN/Microsoft.SharePoint.dll, and _layouts from the hive's TEMPLATE/LAYOUTS
 #   START_TIMEOUT    seconds `start` waits for the server to answer (default 60)
 
 set -euo pipefail
@@ -60,17 +64,31 @@ if [ "$MODE" = stop ]; then
 fi
 
 # --- assemble the web root ---
-if [ ! -d "$BUILD_DIR" ]; then
-    echo "serve.sh: build output $BUILD_DIR not found (build 003 first)" >&2
-    exit 1
+if [ "${INSTALLED:-0}" = 1 ]; then
+    HIVE="${SHAREPOINT_HIVE:?serve.sh: INSTALLED=1 needs SHAREPOINT_HIVE}"
+    CONFIG="$(dirname "${SHAREPOINT_FARM:?serve.sh: INSTALLED=1 needs SHAREPOINT_FARM}")/VirtualDirectories/$PORT/web.config"
+    LAYOUTS="$HIVE/TEMPLATE/LAYOUTS"
+    ASSEMBLIES=("$HIVE/BIN/Microsoft.SharePoint.dll" "$HIVE"/GAC/*.dll)
+else
+    CONFIG="$SERVER_SRC/web.config"
+    LAYOUTS="$SERVER_SRC/Layouts"
+    # the server's assemblies and their dependencies (BELRELIO.Licencing, the Microsoft.SharePoint stand-in, ...)
+    ASSEMBLIES=("$BUILD_DIR"/*.dll "$BUILD_DIR"/*.pdb "$BUILD_DIR"/*.exe)
 fi
+for needed in "$CONFIG" "$LAYOUTS" "${ASSEMBLIES[0]}"; do
+    if [ ! -e "$needed" ]; then
+        echo "serve.sh: $needed not found (build 003 first, or install the farm for INSTALLED=1)" >&2
+        exit 1
+    fi
+done
 [ -f "$PID_FILE" ] && stop_server
 rm -rf "$WEB_ROOT/bin" "$WEB_ROOT/_layouts" "$WEB_ROOT/web.config"
 mkdir -p "$WEB_ROOT/bin" "$WEB_ROOT/_layouts" "$TMP_DIR"
-# the server's assemblies and their dependencies (BELRELIO.Licencing, the Microsoft.SharePoint stand-in, ...)
-find "$BUILD_DIR" -maxdepth 1 -type f \( -name '*.dll' -o -name '*.pdb' -o -name '*.exe' \) -exec cp {} "$WEB_ROOT/bin/" \;
-[ -f "$SERVER_SRC/web.config" ] && cp "$SERVER_SRC/web.config" "$WEB_ROOT/web.config"
-[ -d "$SERVER_SRC/Layouts" ] && cp -r "$SERVER_SRC/Layouts/." "$WEB_ROOT/_layouts/"
+for assembly in "${ASSEMBLIES[@]}"; do
+    [ -f "$assembly" ] && cp "$assembly" "$WEB_ROOT/bin/"
+done
+cp "$CONFIG" "$WEB_ROOT/web.config"
+cp -r "$LAYOUTS/." "$WEB_ROOT/_layouts/"
 [ -d "$HERE/pages" ] && cp -r "$HERE/pages/." "$WEB_ROOT/"
 
 if [ "$MODE" = assemble ]; then
@@ -133,8 +151,15 @@ http {
             fastcgi_param SCRIPT_NAME /_layouts/\$2;
             fastcgi_param SCRIPT_FILENAME \$document_root/_layouts/\$2;
         }
-        # the host page answers under every site's path, as a list's form pages do
-        location ~ ^/(.+?)/WebPartHost\.aspx\$ {
+        # an .aspx address that is no file is a list's form page: the host page answers it, keeping the address
+        location ~ \.aspx\$ {
+            try_files \$uri @formpage;
+            fastcgi_pass unix:$SOCKET;
+            include $TMP_DIR/fastcgi.params;
+            fastcgi_param SCRIPT_NAME \$fastcgi_script_name;
+            fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
+        }
+        location @formpage {
             fastcgi_pass unix:$SOCKET;
             include $TMP_DIR/fastcgi.params;
             fastcgi_param SCRIPT_NAME /WebPartHost.aspx;

@@ -8,7 +8,7 @@ Imports System.Xml.Linq
 
 ''' <summary>
 ''' The setup's demo option through Form1, on a farm file and hive of the test's own whose web application is at a free
-''' port, then the server (stubs/IIS/serve.sh) serving that farm.
+''' port, then the server (stubs/IIS/serve.sh) serving that farm as the setup installed it.
 ''' </summary>
 Public Class DemoTests
   Implements IDisposable
@@ -105,19 +105,13 @@ Public Class DemoTests
     Next
   End Sub
 
+  ''' <summary>Serves the farm as the setup installed it (serve.sh with INSTALLED=1).</summary>
   Private Sub Serve(mode As String)
-    Dim build As String = Path.Combine(folder, "build")
-    If mode = "start" Then
-      ' the server's build output, with the assemblies the setup deployed into the farm's GAC (the web parts among them)
-      Directory.CreateDirectory(build)
-      For Each file In Directory.GetFiles(Path.Combine(repository, "003_BELRELIOPowerWebForms", "src", "bin", "Debug", "net48")).Concat(Directory.GetFiles(Path.Combine(folder, "hive", "GAC")))
-        IO.File.Copy(file, Path.Combine(build, Path.GetFileName(file)), True)
-      Next
-    End If
-    Dim start As New ProcessStartInfo("bash", """" & Path.Combine(repository, "stubs", "IIS", "serve.sh") & """ " & mode & " """ & build & """") With {
+    Dim start As New ProcessStartInfo("bash", """" & Path.Combine(repository, "stubs", "IIS", "serve.sh") & """ " & mode) With {
       .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
     start.EnvironmentVariables("PORT") = port.ToString()
     start.EnvironmentVariables("WEB_ROOT") = Path.Combine(folder, "root")
+    start.EnvironmentVariables("INSTALLED") = "1"
     Using serving As Process = Process.Start(start)
       Dim output As String = serving.StandardError.ReadToEnd() & serving.StandardOutput.ReadToEnd()
       serving.WaitForExit()
@@ -171,9 +165,35 @@ Public Class DemoTests
     Assert.Equal({"RCMPR S.A. : HS Mobile Phone 4 (10)", "RCMPR S.A. : Projector XDF 234 (3)", "RCMPR S.A. : WFD Hard Disk 1TB (2)"}, items.Select(Function(i) value(i, "Title")))
     Assert.All(items, Sub(i) Assert.Equal({"2;#RCMPR S.A.", "test@rcmpr.example"}, {value(i, "Customer"), value(i, "Customers$Email")}))
 
-    Dim page As String = [Get](WebRequest.Create(web & "/WebPartHost.aspx?List=Orders&ListName=Orders&Form=EditForm&ID=1&IFrameMode=No"))
+    Dim page As String = [Get](WebRequest.Create(web & "/Lists/Orders/EditForm.aspx?ID=1"))
     Assert.Contains("name=""_pf_ListName"" value=""Orders""", page)
     Assert.Contains("name=""_pf_ItemID"" value=""1""", page)
     Assert.Contains("name=""_pf_SiteURL"" value=""" & web & """", page)
+    Dim plain As String = [Get](WebRequest.Create(siteUrl & "/Lists/BELRELIO PowerWebForms Customizations/EditForm.aspx?ID=1"))
+    Assert.Contains("id=""ListFormWebPart""", plain)
+    Assert.DoesNotContain("_pf_ListName", plain)
+  End Sub
+
+  Private Shared Function ActionLink(page As String, action As String) As String
+    Return WebUtility.HtmlDecode(Text.RegularExpressions.Regex.Match(page, "http[^']*/_layouts/BELRELIO/PowerWebForms/RegisterPowerWebFormsPage\.aspx\?action=" & action & "[^']*").Value)
+  End Function
+
+  <Fact>
+  Public Sub TheListMenuActionRegistersAndRestoresTheWebPartOnAListsDisplayForm()
+    InstallWithDemo()
+    Serve("start")
+    Dim form As String = siteUrl & "/Lists/BELRELIO PowerWebForms Customizations/DispForm.aspx"
+    Dim page As String = [Get](WebRequest.Create(form))
+    Assert.Contains("text=""Content Type(s): [Item, Folder]. Register Power Forms HTML for Display Item""", page)
+
+    Dim registered As String = [Get](WebRequest.Create(ActionLink(page, "RegisterDisplay")))
+    Assert.Contains("name=""_pf_ListName"" value=""BELRELIO PowerWebForms Customizations""", registered)
+    Assert.Contains("Restore SP Form for Display Item", registered)
+    Dim restored As String = [Get](WebRequest.Create(ActionLink(registered, "RestoreDisplay")))
+    Assert.Contains("id=""ListFormWebPart""", restored)
+    Assert.DoesNotContain("_pf_ListName", restored)
+
+    Dim unknown As String = Text.RegularExpressions.Regex.Replace(ActionLink(restored, "RegisterDisplay"), "listId=[^&]*", "listId=" & Guid.NewGuid().ToString())
+    Assert.Contains("List does not exist.", [Get](WebRequest.Create(unknown)))
   End Sub
 End Class

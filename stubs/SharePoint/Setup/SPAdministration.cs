@@ -3,7 +3,8 @@
 // deployment as timer jobs that stsadm -o execadmsvcjobs runs, web applications with their site collections and
 // web.config modifications, and the content service that writes those modifications into each web application's
 // web.config (the folder its Path attribute names, relative to the farm file; by default
-// VirtualDirectories/<port> beside the farm file).
+// VirtualDirectories/<port> beside the farm file; made from Setup/web.config, as SharePoint makes it for a new web
+// application, when there is none).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -166,19 +167,33 @@ namespace Microsoft.SharePoint.Administration
         }
 
         /// <summary>Copies (or deletes) the files the manifest names: TemplateFiles below the hive's TEMPLATE folder,
-        /// Assemblies into the hive's GAC folder.</summary>
+        /// Assemblies into the hive's GAC folder, each FeatureManifest with the element files its Feature.xml names
+        /// below TEMPLATE/FEATURES.</summary>
         private void CopyFiles(bool copy)
         {
             string folder = Extract(FilePath);
             try
             {
                 XElement manifest = XElement.Load(Path.Combine(folder, "manifest.xml"));
-                foreach (XElement file in manifest.Descendants().Where(e => e.Name.LocalName == "TemplateFile" || e.Name.LocalName == "Assembly"))
+                var files = new List<KeyValuePair<string, string>>();
+                foreach (XElement file in manifest.Descendants().Where(e => e.Name.LocalName == "TemplateFile" || e.Name.LocalName == "Assembly" || e.Name.LocalName == "FeatureManifest"))
                 {
                     string location = FarmStore.Attr(file, "Location").Replace('\\', '/');
-                    string target = file.Name.LocalName == "Assembly"
-                        ? Path.Combine(Utilities.SPUtility.GetGenericSetupPath("GAC"), Path.GetFileName(location))
-                        : Path.Combine(Utilities.SPUtility.GetGenericSetupPath("TEMPLATE"), location);
+                    if (file.Name.LocalName == "Assembly")
+                        files.Add(new KeyValuePair<string, string>(location, Path.Combine(Utilities.SPUtility.GetGenericSetupPath("GAC"), Path.GetFileName(location))));
+                    else if (file.Name.LocalName == "TemplateFile")
+                        files.Add(new KeyValuePair<string, string>(location, Path.Combine(Utilities.SPUtility.GetGenericSetupPath("TEMPLATE"), location)));
+                    else
+                    {
+                        string feature = Path.GetDirectoryName(location);
+                        files.AddRange(XElement.Load(Path.Combine(folder, location)).Descendants().Where(e => e.Name.LocalName == "ElementManifest" || e.Name.LocalName == "ElementFile")
+                            .Select(e => Path.Combine(feature, FarmStore.Attr(e, "Location").Replace('\\', '/'))).Concat(new[] { location })
+                            .Select(f => new KeyValuePair<string, string>(f, Path.Combine(Utilities.SPUtility.GetGenericSetupPath("TEMPLATE/FEATURES"), f))));
+                    }
+                }
+                foreach (KeyValuePair<string, string> file in files)
+                {
+                    string location = file.Key, target = file.Value;
                     if (copy)
                     {
                         Directory.CreateDirectory(Path.GetDirectoryName(target));
@@ -355,10 +370,8 @@ namespace Microsoft.SharePoint.Administration
                     List<SPWebConfigModification> applied = SPWebConfigModification.Read(appliedElement).ToList();
                     string file = Path.Combine(application.PhysicalPath, "web.config");
                     var config = new XmlDocument { PreserveWhitespace = true };
-                    if (File.Exists(file))
-                        config.Load(file);
-                    else
-                        config.LoadXml("<configuration />");
+                    using (Stream seed = File.Exists(file) ? File.OpenRead(file) : typeof(SPWebService).Assembly.GetManifestResourceStream("web.config"))
+                        config.Load(seed);
                     foreach (SPWebConfigModification old in applied.Where(a => a.Type == SPWebConfigModification.SPWebConfigModificationType.EnsureChildNode && !wanted.Any(w => w.Path == a.Path && w.Name == a.Name)).Reverse())
                         foreach (XmlNode parent in config.SelectNodes(old.Path))
                             foreach (XmlNode node in parent.SelectNodes(old.Name).Cast<XmlNode>().ToList())

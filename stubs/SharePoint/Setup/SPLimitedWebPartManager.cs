@@ -1,9 +1,9 @@
 // Stand-in for SharePoint's web part manager of a page (Microsoft.SharePoint.WebPartPages.SPLimitedWebPartManager):
 // the web parts of a page are the web's WebPartPages/Page Url (server-relative)/WebPart elements: ID, Type (the
 // type's assembly-qualified name), Zone, ZoneIndex, the imported .webpart XML and the saved Property Name Value
-// pairs (the web part's personalizable properties, Title and Hidden). A web part is instantiated by reflection when
-// its type can be loaded (from the process, else from the hive's GAC folder, where a deployed solution puts its
-// assemblies); otherwise it stays an ErrorWebPart that keeps its XML.
+// pairs (the web part's personalizable properties, Title, Hidden, Width and Height). A web part is instantiated by
+// reflection when its type can be loaded (from the process, else from the hive's GAC folder, where a deployed solution
+// puts its assemblies); otherwise it stays an ErrorWebPart that keeps its XML.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -120,11 +120,11 @@ namespace Microsoft.SharePoint.WebPartPages
         private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<System.Web.UI.WebControls.WebParts.WebPart, XElement> ImportedXmls =
             new System.Runtime.CompilerServices.ConditionalWeakTable<System.Web.UI.WebControls.WebParts.WebPart, XElement>();
 
-        /// <summary>The properties kept for a web part: Title, Hidden and those marked Personalizable.</summary>
+        /// <summary>The properties kept for a web part: Title, Hidden, Width, Height and those marked Personalizable.</summary>
         private static IEnumerable<PropertyInfo> SavedProperties(Type type)
         {
             return type.GetProperties(BindingFlags.Public | BindingFlags.Instance).Where(p => p.CanRead && p.CanWrite && p.GetIndexParameters().Length == 0
-                && (p.Name == "Title" || p.Name == "Hidden" || p.GetCustomAttributes(typeof(PersonalizableAttribute), true).Any()));
+                && (new[] { "Title", "Hidden", "Width", "Height" }.Contains(p.Name) || p.GetCustomAttributes(typeof(PersonalizableAttribute), true).Any()));
         }
 
         private static void WriteProperties(XElement element, System.Web.UI.WebControls.WebParts.WebPart webPart)

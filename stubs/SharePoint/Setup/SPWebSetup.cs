@@ -1,6 +1,7 @@
 // Stand-in for the parts of SharePoint's site, web, list and field object model that the setup (007) calls to
 // create its lists, libraries, galleries, sub-sites and fields: site collection features (Site/Features/Feature
-// Id), the site's webs (a sub-site is a Webs/Web element inside its parent web), the web part gallery (a library
+// Id; a feature is installed when a deployed solution put its Feature.xml below the hive's TEMPLATE/FEATURES,
+// and its element files give its custom actions), the site's webs (a sub-site is a Webs/Web element inside its parent web), the web part gallery (a library
 // _catalogs/wp of the root web, made on first use as every site collection has one), new lists with their default
 // view, new fields written into the list's Fields element, and file uploads from streams.
 using System;
@@ -149,6 +150,8 @@ namespace Microsoft.SharePoint
         {
             lock (FarmStore.Sync)
             {
+                if (SPFeatureDefinition.Find(featureId) == null)
+                    throw new SPException("Feature with Id '" + featureId + "' is not installed in this farm, and cannot be added to this scope.");
                 if (this[featureId] != null)
                     throw new SPException("Feature with Id '" + featureId + "' is already activated at scope '" + owner.E.Name + "'.");
                 FarmStore.Child(owner.E, "Features").Add(new XElement("Feature", new XAttribute("Id", featureId), new XAttribute("Activated", DateTime.Now.ToString("s"))));
@@ -173,9 +176,12 @@ namespace Microsoft.SharePoint
 
     public partial class SPFeature
     {
-        internal SPFeature(Guid id) { DefinitionId = id; }
+        private readonly Guid id;
 
-        public Guid DefinitionId { get; private set; }
+        internal SPFeature(Guid id) { this.id = id; }
+
+        /// <summary>The installed definition of the feature; null once the solution that held it is retracted.</summary>
+        internal Administration.SPFeatureDefinition Definition { get { return Administration.SPFeatureDefinition.Find(id); } }
     }
 
     public partial class SPListCollection
@@ -359,5 +365,47 @@ namespace Microsoft.SharePoint
     public partial class SPFile
     {
         public void Update() { FarmStore.Save(); }
+    }
+}
+
+namespace Microsoft.SharePoint.Administration
+{
+    /// <summary>A feature installed in the hive: TEMPLATE/FEATURES/&lt;folder&gt;/Feature.xml and the element files
+    /// its ElementManifests name.</summary>
+    internal partial class SPFeatureDefinition
+    {
+        private static readonly XNamespace Ns = "http://schemas.microsoft.com/sharepoint/";
+        private readonly string file;
+
+        private SPFeatureDefinition(string file) { this.file = file; }
+
+        /// <summary>The installed feature of that id, or null.</summary>
+        internal static SPFeatureDefinition Find(Guid id)
+        {
+            string features = Utilities.SPUtility.GetGenericSetupPath("TEMPLATE/FEATURES");
+            if (!Directory.Exists(features))
+                return null;
+            string file = Directory.GetFiles(features, "Feature.xml", SearchOption.AllDirectories)
+                .FirstOrDefault(f => Guid.TryParse(FarmStore.Attr(XElement.Load(f), "Id"), out Guid found) && found == id);
+            return file == null ? null : new SPFeatureDefinition(file);
+        }
+
+        /// <summary>The elements (CustomAction, …) of the feature's element files.</summary>
+        private IEnumerable<XElement> Elements
+        {
+            get
+            {
+                string folder = Path.GetDirectoryName(file);
+                return XElement.Load(file).Descendants(Ns + "ElementManifest")
+                    .SelectMany(m => XElement.Load(Path.Combine(folder, FarmStore.Attr(m, "Location").Replace('\\', '/'))).Elements());
+            }
+        }
+
+        /// <summary>The CustomAction elements of the features activated on the site collection.</summary>
+        internal static IEnumerable<XElement> CustomActions(SPSite site)
+        {
+            return site.Features.Cast<SPFeature>().Select(f => f.Definition).Where(d => d != null)
+                .SelectMany(d => d.Elements).Where(e => e.Name.LocalName == "CustomAction");
+        }
     }
 }

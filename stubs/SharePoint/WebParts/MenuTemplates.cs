@@ -1,7 +1,12 @@
-// Stand-in for SharePoint's menu templates (Microsoft.SharePoint.WebControls.MenuItemTemplate, SubMenuTemplate): the
-// items of a list's drop-down menus, rendered as SharePoint renders them, as ie:menuitem elements that its menu
-// script shows.
+// Stand-in for SharePoint's menu templates (Microsoft.SharePoint.WebControls.MenuItemTemplate, SubMenuTemplate,
+// FeatureMenuTemplate): the items of a list's drop-down menus, rendered as SharePoint renders them, as ie:menuitem
+// elements that its menu script shows; a FeatureMenuTemplate holds the controls (ControlAssembly/ControlClass) of the
+// custom actions that the features active on the site collection declare for its location and group.
+using System;
+using System.Linq;
 using System.Web.UI;
+using System.Xml.Linq;
+using Microsoft.SharePoint.Administration;
 
 namespace Microsoft.SharePoint.WebControls
 {
@@ -51,6 +56,23 @@ namespace Microsoft.SharePoint.WebControls
             writer.RenderBeginTag("ie:menuitem");
             RenderChildren(writer);
             writer.RenderEndTag();
+        }
+    }
+
+    /// <summary>The custom actions of a menu (e.g. Location Microsoft.SharePoint.StandardMenu, GroupId ActionsMenu) that
+    /// active features declare with a control class, in Sequence order.</summary>
+    public partial class FeatureMenuTemplate : Control
+    {
+        public string Location { get; set; }
+
+        public string GroupId { get; set; }
+
+        protected override void CreateChildControls()
+        {
+            foreach (XElement action in SPFeatureDefinition.CustomActions(SPContext.Current.Site)
+                .Where(a => FarmStore.Attr(a, "Location") == Location && FarmStore.Attr(a, "GroupId") == GroupId && FarmStore.Attr(a, "ControlClass") != "")
+                .OrderBy(a => int.TryParse(FarmStore.Attr(a, "Sequence"), out int sequence) ? sequence : int.MaxValue))
+                Controls.Add((Control)Activator.CreateInstance(Type.GetType(FarmStore.Attr(action, "ControlClass") + ", " + FarmStore.Attr(action, "ControlAssembly"), true)));
         }
     }
 }

@@ -1,6 +1,8 @@
-// Stand-in for the list of SharePoint's request context (SPContext.List): the list that a list page or a form page
-// belongs to, named by the page's "List" query string value (the list's id, as SharePoint writes it, or its title).
+// Stand-in for the list of SharePoint's request context (SPContext.List): the list that a page belongs to, named by
+// the page's "List" query string value (the list's id, as SharePoint writes it, or its title), or else the list whose
+// folder holds the page (its form pages).
 using System;
+using System.Linq;
 using System.Web;
 
 namespace Microsoft.SharePoint
@@ -9,17 +11,24 @@ namespace Microsoft.SharePoint
     {
         private SPList list;
 
-        /// <summary>The list of the request in the current web; null on pages that name no list; throws when the
-        /// list named does not exist.</summary>
+        /// <summary>The list of the request in the current web; null on pages that name no list and lie in no list's
+        /// folder; throws when the list named does not exist.</summary>
         public SPList List
         {
             get
             {
                 if (list != null)
                     return list;
-                string named = HttpContext.Current == null ? null : HttpContext.Current.Request.QueryString["List"];
-                if (string.IsNullOrEmpty(named))
+                HttpRequest request = HttpContext.Current == null ? null : HttpContext.Current.Request;
+                if (request == null)
                     return null;
+                string named = request.QueryString["List"];
+                if (string.IsNullOrEmpty(named))
+                {
+                    string path = SPAddress.PathOf(new Uri(request.Url, request.RawUrl));
+                    return list = web.Lists.Cast<SPList>().Where(l => SPAddress.Under(path, l.RootServerRelativeUrl))
+                        .OrderByDescending(l => l.RootServerRelativeUrl.Length).FirstOrDefault();
+                }
                 Guid id;
                 list = Guid.TryParse(named, out id) ? web.Lists[id] : web.Lists[named];
                 return list;

@@ -1,12 +1,16 @@
 // Stand-in for SharePoint's ribbon control (Microsoft.SharePoint.WebControls.SPRibbon): the page's ribbon renders the
-// tabs and groups its page declares inside it, followed by the controls that others add with RegisterDataExtension,
-// each under the location it was registered for.
+// tabs and groups its page declares inside it, then, for each tab made available, the groups that the ribbon custom
+// actions (CommandUIDefinition) of the features active on the site collection add to it; the controls that others add
+// with RegisterDataExtension show inside the element of the location they were registered for, and nowhere when no
+// active feature defines it.
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Xml;
+using System.Xml.Linq;
+using Microsoft.SharePoint.Administration;
 
 namespace Microsoft.SharePoint.WebControls
 {
@@ -14,6 +18,7 @@ namespace Microsoft.SharePoint.WebControls
     public partial class SPRibbon : WebControl
     {
         private readonly List<KeyValuePair<string, XmlNode>> extensions = new List<KeyValuePair<string, XmlNode>>();
+        private readonly List<string> tabs = new List<string>();
 
         public SPRibbon() : base(HtmlTextWriterTag.Div) { }
 
@@ -35,27 +40,46 @@ namespace Microsoft.SharePoint.WebControls
             extensions.Add(new KeyValuePair<string, XmlNode>(xpath, xmlNode));
         }
 
+        /// <summary>Shows the tab, e.g. Ribbon.ListForm.Display, with the groups that active features add to it.</summary>
+        public void MakeTabAvailable(string tabId)
+        {
+            tabs.Add(tabId);
+        }
+
         protected override void AddAttributesToRender(HtmlTextWriter writer)
         {
             writer.AddAttribute(HtmlTextWriterAttribute.Class, "ms-cui-ribbon");
             base.AddAttributesToRender(writer);
         }
 
-        /// <summary>The page's own tabs and groups, then per location its extension controls in Sequence order.</summary>
+        /// <summary>The page's own tabs and groups, then the groups that active features define for its tabs, with the
+        /// extension controls of each location in Sequence order.</summary>
         protected override void RenderContents(HtmlTextWriter writer)
         {
             writer.Write("<div class=\"ms-cui-topBar1\"></div><div class=\"ms-cui-topBar2\"></div>");
             base.RenderContents(writer);
-            foreach (IGrouping<string, XmlNode> location in extensions.GroupBy(e => e.Key, e => e.Value))
-            {
-                string parentId = location.Key.EndsWith("._children") ? location.Key.Substring(0, location.Key.Length - "._children".Length) : location.Key;
-                writer.AddAttribute(HtmlTextWriterAttribute.Id, parentId);
-                writer.AddAttribute(HtmlTextWriterAttribute.Class, "ms-cui-group");
-                writer.RenderBeginTag(HtmlTextWriterTag.Span);
-                foreach (XmlNode node in location.OrderBy(n => Sequence(n)))
-                    RenderControl(writer, node);
-                writer.RenderEndTag();
-            }
+            ILookup<string, XmlNode> controls = extensions.ToLookup(e => e.Key.EndsWith("._children") ? e.Key.Substring(0, e.Key.Length - "._children".Length) : e.Key, e => e.Value);
+            IEnumerable<XElement> definitions = SPContext.Current == null ? Enumerable.Empty<XElement>() : SPFeatureDefinition.CustomActions(SPContext.Current.Site)
+                .Where(a => FarmStore.Attr(a, "Location").StartsWith("CommandUI.Ribbon")).Descendants().Where(d => d.Name.LocalName == "CommandUIDefinition");
+            foreach (XElement definition in definitions.Where(d => tabs.Any(t => FarmStore.Attr(d, "Location") == t + ".Groups._children")))
+                foreach (XElement element in definition.Elements())
+                    RenderDefinition(writer, element, controls);
+        }
+
+        /// <summary>A ribbon element that a feature defines (Group, Controls, FlyoutAnchor, Menu, …) with its label, the
+        /// elements inside it and the extension controls registered for its id.</summary>
+        private static void RenderDefinition(HtmlTextWriter writer, XElement element, ILookup<string, XmlNode> controls)
+        {
+            string id = FarmStore.Attr(element, "Id");
+            writer.AddAttribute(HtmlTextWriterAttribute.Id, id);
+            writer.AddAttribute(HtmlTextWriterAttribute.Class, "ms-cui-" + element.Name.LocalName.ToLowerInvariant());
+            writer.RenderBeginTag(HtmlTextWriterTag.Span);
+            writer.WriteEncodedText(FarmStore.Attr(element, "Title", FarmStore.Attr(element, "LabelText")));
+            foreach (XElement child in element.Elements())
+                RenderDefinition(writer, child, controls);
+            foreach (XmlNode node in controls[id].OrderBy(n => Sequence(n)))
+                RenderControl(writer, node);
+            writer.RenderEndTag();
         }
 
         private static int Sequence(XmlNode node)

@@ -1,0 +1,1 @@
+<%@ Page Language="C#" Inherits="BELRELIO.PowerWebForms.Setup.RegisterPowerWebFormsPage, BELRELIO.PowerWebForms.Registration" %>
