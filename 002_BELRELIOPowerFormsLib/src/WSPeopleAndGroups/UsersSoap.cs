@@ -11,7 +11,7 @@ namespace BELRELIO.PowerForms.Lib.WSPeopleAndGroups {
         
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults=true)]
         [System.ServiceModel.OperationContractAttribute(AsyncPattern=true, Action="http://webforms.example/GetCurrentUser", ReplyAction="*")]
-        System.IAsyncResult BeginGetCurrentUser(string url, System.AsyncCallback callback, object asyncState);
+        System.IAsyncResult BeginGetCurrentUser(System.AsyncCallback callback, object asyncState);
         
         BELRELIO.PowerForms.Lib.WSPeopleAndGroups.UserResult EndGetCurrentUser(System.IAsyncResult result);
     }

@@ -11,12 +11,6 @@ namespace BELRELIO.PowerForms.Lib.WSPeopleAndGroups {
         
         private System.Threading.SendOrPostCallback onLoadPeopleAndGroupsCompletedDelegate;
         
-        private BeginOperationDelegate onBeginGetCurrentUserDelegate;
-        
-        private EndOperationDelegate onEndGetCurrentUserDelegate;
-        
-        private System.Threading.SendOrPostCallback onGetCurrentUserCompletedDelegate;
-        
         private BeginOperationDelegate onBeginOpenDelegate;
         
         private EndOperationDelegate onEndOpenDelegate;
@@ -49,8 +43,6 @@ namespace BELRELIO.PowerForms.Lib.WSPeopleAndGroups {
         }
         
         public event System.EventHandler<LoadPeopleAndGroupsCompletedEventArgs> LoadPeopleAndGroupsCompleted;
-        
-        public event System.EventHandler<GetCurrentUserCompletedEventArgs> GetCurrentUserCompleted;
         
         public event System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> OpenCompleted;
         
@@ -111,49 +103,13 @@ namespace BELRELIO.PowerForms.Lib.WSPeopleAndGroups {
         }
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
-        System.IAsyncResult UsersSoap.BeginGetCurrentUser(string url, System.AsyncCallback callback, object asyncState) {
-            return base.Channel.BeginGetCurrentUser(url, callback, asyncState);
+        System.IAsyncResult UsersSoap.BeginGetCurrentUser(System.AsyncCallback callback, object asyncState) {
+            return base.Channel.BeginGetCurrentUser(callback, asyncState);
         }
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         UserResult UsersSoap.EndGetCurrentUser(System.IAsyncResult result) {
             return base.Channel.EndGetCurrentUser(result);
-        }
-        
-        private System.IAsyncResult OnBeginGetCurrentUser(object[] inValues, System.AsyncCallback callback, object asyncState) {
-            string url = ((string)(inValues[0]));
-            return ((UsersSoap)(this)).BeginGetCurrentUser(url, callback, asyncState);
-        }
-        
-        private object[] OnEndGetCurrentUser(System.IAsyncResult result) {
-            UserResult retVal = ((UsersSoap)(this)).EndGetCurrentUser(result);
-            return new object[] {
-                    retVal};
-        }
-        
-        private void OnGetCurrentUserCompleted(object state) {
-            if ((this.GetCurrentUserCompleted != null)) {
-                InvokeAsyncCompletedEventArgs e = ((InvokeAsyncCompletedEventArgs)(state));
-                this.GetCurrentUserCompleted(this, new GetCurrentUserCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
-            }
-        }
-        
-        public void GetCurrentUserAsync(string url) {
-            this.GetCurrentUserAsync(url, null);
-        }
-        
-        public void GetCurrentUserAsync(string url, object userState) {
-            if ((this.onBeginGetCurrentUserDelegate == null)) {
-                this.onBeginGetCurrentUserDelegate = new BeginOperationDelegate(this.OnBeginGetCurrentUser);
-            }
-            if ((this.onEndGetCurrentUserDelegate == null)) {
-                this.onEndGetCurrentUserDelegate = new EndOperationDelegate(this.OnEndGetCurrentUser);
-            }
-            if ((this.onGetCurrentUserCompletedDelegate == null)) {
-                this.onGetCurrentUserCompletedDelegate = new System.Threading.SendOrPostCallback(this.OnGetCurrentUserCompleted);
-            }
-            base.InvokeAsync(this.onBeginGetCurrentUserDelegate, new object[] {
-                        url}, this.onEndGetCurrentUserDelegate, this.onGetCurrentUserCompletedDelegate, userState);
         }
         
         private System.IAsyncResult OnBeginOpen(object[] inValues, System.AsyncCallback callback, object asyncState) {
@@ -249,9 +205,8 @@ namespace BELRELIO.PowerForms.Lib.WSPeopleAndGroups {
                 return _result;
             }
             
-            public System.IAsyncResult BeginGetCurrentUser(string url, System.AsyncCallback callback, object asyncState) {
-                object[] _args = new object[1];
-                _args[0] = url;
+            public System.IAsyncResult BeginGetCurrentUser(System.AsyncCallback callback, object asyncState) {
+                object[] _args = new object[0];
                 System.IAsyncResult _result = base.BeginInvoke("GetCurrentUser", _args, callback, asyncState);
                 return _result;
             }

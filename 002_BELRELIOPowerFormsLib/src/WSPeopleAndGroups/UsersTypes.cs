@@ -375,23 +375,4 @@ namespace BELRELIO.PowerForms.Lib.WSPeopleAndGroups {
         }
     }
     
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    public partial class GetCurrentUserCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
-        
-        private object[] results;
-        
-        public GetCurrentUserCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
-                base(exception, cancelled, userState) {
-            this.results = results;
-        }
-        
-        public UserResult Result {
-            get {
-                base.RaiseExceptionIfNecessary();
-                return ((UserResult)(this.results[0]));
-            }
-        }
-    }
-    
 }

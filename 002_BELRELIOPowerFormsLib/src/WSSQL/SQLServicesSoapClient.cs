@@ -5,23 +5,11 @@ namespace BELRELIO.PowerForms.Lib.WSSQL {
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
     public partial class SQLServicesSoapClient : System.ServiceModel.ClientBase<SQLServicesSoap>, SQLServicesSoap {
         
-        private BeginOperationDelegate onBeginLoadQueryByNameDelegate;
-        
-        private EndOperationDelegate onEndLoadQueryByNameDelegate;
-        
-        private System.Threading.SendOrPostCallback onLoadQueryByNameCompletedDelegate;
-        
         private BeginOperationDelegate onBeginLoadQueryDelegate;
         
         private EndOperationDelegate onEndLoadQueryDelegate;
         
         private System.Threading.SendOrPostCallback onLoadQueryCompletedDelegate;
-        
-        private BeginOperationDelegate onBeginLoadAggregatedQueryDelegate;
-        
-        private EndOperationDelegate onEndLoadAggregatedQueryDelegate;
-        
-        private System.Threading.SendOrPostCallback onLoadAggregatedQueryCompletedDelegate;
         
         private BeginOperationDelegate onBeginOpenDelegate;
         
@@ -54,11 +42,7 @@ namespace BELRELIO.PowerForms.Lib.WSSQL {
                 base(binding, remoteAddress) {
         }
         
-        public event System.EventHandler<LoadQueryByNameCompletedEventArgs> LoadQueryByNameCompleted;
-        
         public event System.EventHandler<LoadQueryCompletedEventArgs> LoadQueryCompleted;
-        
-        public event System.EventHandler<LoadAggregatedQueryCompletedEventArgs> LoadAggregatedQueryCompleted;
         
         public event System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> OpenCompleted;
         
@@ -72,46 +56,6 @@ namespace BELRELIO.PowerForms.Lib.WSSQL {
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         ListItemCollectionResult SQLServicesSoap.EndLoadQueryByName(System.IAsyncResult result) {
             return base.Channel.EndLoadQueryByName(result);
-        }
-        
-        private System.IAsyncResult OnBeginLoadQueryByName(object[] inValues, System.AsyncCallback callback, object asyncState) {
-            string queryListUrl = ((string)(inValues[0]));
-            string queryListIdOrName = ((string)(inValues[1]));
-            string queryName = ((string)(inValues[2]));
-            return ((SQLServicesSoap)(this)).BeginLoadQueryByName(queryListUrl, queryListIdOrName, queryName, callback, asyncState);
-        }
-        
-        private object[] OnEndLoadQueryByName(System.IAsyncResult result) {
-            ListItemCollectionResult retVal = ((SQLServicesSoap)(this)).EndLoadQueryByName(result);
-            return new object[] {
-                    retVal};
-        }
-        
-        private void OnLoadQueryByNameCompleted(object state) {
-            if ((this.LoadQueryByNameCompleted != null)) {
-                InvokeAsyncCompletedEventArgs e = ((InvokeAsyncCompletedEventArgs)(state));
-                this.LoadQueryByNameCompleted(this, new LoadQueryByNameCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
-            }
-        }
-        
-        public void LoadQueryByNameAsync(string queryListUrl, string queryListIdOrName, string queryName) {
-            this.LoadQueryByNameAsync(queryListUrl, queryListIdOrName, queryName, null);
-        }
-        
-        public void LoadQueryByNameAsync(string queryListUrl, string queryListIdOrName, string queryName, object userState) {
-            if ((this.onBeginLoadQueryByNameDelegate == null)) {
-                this.onBeginLoadQueryByNameDelegate = new BeginOperationDelegate(this.OnBeginLoadQueryByName);
-            }
-            if ((this.onEndLoadQueryByNameDelegate == null)) {
-                this.onEndLoadQueryByNameDelegate = new EndOperationDelegate(this.OnEndLoadQueryByName);
-            }
-            if ((this.onLoadQueryByNameCompletedDelegate == null)) {
-                this.onLoadQueryByNameCompletedDelegate = new System.Threading.SendOrPostCallback(this.OnLoadQueryByNameCompleted);
-            }
-            base.InvokeAsync(this.onBeginLoadQueryByNameDelegate, new object[] {
-                        queryListUrl,
-                        queryListIdOrName,
-                        queryName}, this.onEndLoadQueryByNameDelegate, this.onLoadQueryByNameCompletedDelegate, userState);
         }
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
@@ -174,52 +118,6 @@ namespace BELRELIO.PowerForms.Lib.WSSQL {
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         ListItemCollectionResult SQLServicesSoap.EndLoadAggregatedQuery(System.IAsyncResult result) {
             return base.Channel.EndLoadAggregatedQuery(result);
-        }
-        
-        private System.IAsyncResult OnBeginLoadAggregatedQuery(object[] inValues, System.AsyncCallback callback, object asyncState) {
-            string queryListUrl = ((string)(inValues[0]));
-            string queryListIdOrName = ((string)(inValues[1]));
-            string queryName = ((string)(inValues[2]));
-            BELRELIO.PowerForms.Lib.WSSQL.ListItemValue[] parameters = ((BELRELIO.PowerForms.Lib.WSSQL.ListItemValue[])(inValues[3]));
-            string[] GroupByFields = ((string[])(inValues[4]));
-            string[] SummaryFields = ((string[])(inValues[5]));
-            return ((SQLServicesSoap)(this)).BeginLoadAggregatedQuery(queryListUrl, queryListIdOrName, queryName, parameters, GroupByFields, SummaryFields, callback, asyncState);
-        }
-        
-        private object[] OnEndLoadAggregatedQuery(System.IAsyncResult result) {
-            ListItemCollectionResult retVal = ((SQLServicesSoap)(this)).EndLoadAggregatedQuery(result);
-            return new object[] {
-                    retVal};
-        }
-        
-        private void OnLoadAggregatedQueryCompleted(object state) {
-            if ((this.LoadAggregatedQueryCompleted != null)) {
-                InvokeAsyncCompletedEventArgs e = ((InvokeAsyncCompletedEventArgs)(state));
-                this.LoadAggregatedQueryCompleted(this, new LoadAggregatedQueryCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
-            }
-        }
-        
-        public void LoadAggregatedQueryAsync(string queryListUrl, string queryListIdOrName, string queryName, BELRELIO.PowerForms.Lib.WSSQL.ListItemValue[] parameters, string[] GroupByFields, string[] SummaryFields) {
-            this.LoadAggregatedQueryAsync(queryListUrl, queryListIdOrName, queryName, parameters, GroupByFields, SummaryFields, null);
-        }
-        
-        public void LoadAggregatedQueryAsync(string queryListUrl, string queryListIdOrName, string queryName, BELRELIO.PowerForms.Lib.WSSQL.ListItemValue[] parameters, string[] GroupByFields, string[] SummaryFields, object userState) {
-            if ((this.onBeginLoadAggregatedQueryDelegate == null)) {
-                this.onBeginLoadAggregatedQueryDelegate = new BeginOperationDelegate(this.OnBeginLoadAggregatedQuery);
-            }
-            if ((this.onEndLoadAggregatedQueryDelegate == null)) {
-                this.onEndLoadAggregatedQueryDelegate = new EndOperationDelegate(this.OnEndLoadAggregatedQuery);
-            }
-            if ((this.onLoadAggregatedQueryCompletedDelegate == null)) {
-                this.onLoadAggregatedQueryCompletedDelegate = new System.Threading.SendOrPostCallback(this.OnLoadAggregatedQueryCompleted);
-            }
-            base.InvokeAsync(this.onBeginLoadAggregatedQueryDelegate, new object[] {
-                        queryListUrl,
-                        queryListIdOrName,
-                        queryName,
-                        parameters,
-                        GroupByFields,
-                        SummaryFields}, this.onEndLoadAggregatedQueryDelegate, this.onLoadAggregatedQueryCompletedDelegate, userState);
         }
         
         private System.IAsyncResult OnBeginOpen(object[] inValues, System.AsyncCallback callback, object asyncState) {

@@ -3,7 +3,7 @@ namespace BELRELIO.PowerForms.Lib.WSUtilities {
     
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.233")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://webforms.example/")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://belrelio-components.com/")]
     public class BoolResult : object, System.ComponentModel.INotifyPropertyChanged {
         
         private bool successField;
@@ -46,19 +46,19 @@ namespace BELRELIO.PowerForms.Lib.WSUtilities {
     
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [System.ServiceModel.MessageContractAttribute(WrapperName="SendEmail", WrapperNamespace="http://webforms.example/", IsWrapped=true)]
+    [System.ServiceModel.MessageContractAttribute(WrapperName="SendEmail", WrapperNamespace="http://belrelio-components.com/", IsWrapped=true)]
     public partial class SendEmailRequest {
         
-        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://webforms.example/", Order=0)]
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://belrelio-components.com/", Order=0)]
         public string url;
         
-        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://webforms.example/", Order=1)]
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://belrelio-components.com/", Order=1)]
         public string to;
         
-        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://webforms.example/", Order=2)]
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://belrelio-components.com/", Order=2)]
         public string subject;
         
-        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://webforms.example/", Order=3)]
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://belrelio-components.com/", Order=3)]
         public string body;
         
         public SendEmailRequest() {
@@ -74,10 +74,10 @@ namespace BELRELIO.PowerForms.Lib.WSUtilities {
     
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    [System.ServiceModel.MessageContractAttribute(WrapperName="SendEmailResponse", WrapperNamespace="http://webforms.example/", IsWrapped=true)]
+    [System.ServiceModel.MessageContractAttribute(WrapperName="SendEmailResponse", WrapperNamespace="http://belrelio-components.com/", IsWrapped=true)]
     public partial class SendEmailResponse {
         
-        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://webforms.example/", Order=0)]
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://belrelio-components.com/", Order=0)]
         public BoolResult SendEmailResult;
         
         public SendEmailResponse() {
@@ -85,25 +85,6 @@ namespace BELRELIO.PowerForms.Lib.WSUtilities {
         
         public SendEmailResponse(BoolResult SendEmailResult) {
             this.SendEmailResult = SendEmailResult;
-        }
-    }
-    
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
-    public partial class SendEmailCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
-        
-        private object[] results;
-        
-        public SendEmailCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
-                base(exception, cancelled, userState) {
-            this.results = results;
-        }
-        
-        public BoolResult Result {
-            get {
-                base.RaiseExceptionIfNecessary();
-                return ((BoolResult)(this.results[0]));
-            }
         }
     }
     
