@@ -126,13 +126,6 @@ namespace BELRELIO.PowerForms.Core
 
 
         /// <summary>
-        /// Web Form has been changed
-        /// </summary>
-        public bool IsDirty { get; set; }
-
-
-
-        /// <summary>
         /// Collection of Search Specification objects for query criteria
         /// </summary>
         public List<SearchSpec> Criteria
@@ -429,8 +422,7 @@ namespace BELRELIO.PowerForms.Core
         public ListQuery Clone()
         {
             // Copies through the string forms, so the lists in the clone are new lists. The Name
-            // is not copied, so the clone keeps the default ListQuery1. IsDirty is not copied
-            // either.
+            // is not copied, so the clone keeps the default ListQuery1.
             var q = new ListQuery
             {
                 Url = Url,

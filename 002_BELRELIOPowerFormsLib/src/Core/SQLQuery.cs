@@ -64,13 +64,6 @@ namespace BELRELIO.PowerForms.Core
 
 
 
-        /// <summary>
-        /// Web Form has been changed
-        /// </summary>
-        public bool IsDirty { get; set; }
-
-
-
         public List<SQLQueryParameter> Parameters
         {
             get

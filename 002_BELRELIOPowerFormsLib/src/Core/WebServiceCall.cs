@@ -103,11 +103,6 @@ namespace BELRELIO.PowerForms.Core
         }
 
         /// <summary>
-        /// Kept out of both JSON and XML serialization, and not set anywhere in this class.
-        /// </summary>
-        public bool IsDirty { get; set; }
-
-        /// <summary>
         /// Defaults to true, so a stored definition without this attribute resolves namespace
         /// prefixes.
         /// </summary>
