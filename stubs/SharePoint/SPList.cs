@@ -405,14 +405,6 @@ namespace Microsoft.SharePoint
             return field;
         }
 
-        public SPField GetFieldByInternalName(string strName)
-        {
-            SPField field = fields.FirstOrDefault(f => f.InternalName == strName);
-            if (field == null)
-                throw new ArgumentException("Field '" + strName + "' does not exist.");
-            return field;
-        }
-
         public bool ContainsField(string strName) { return Find(strName) != null; }
 
         public IEnumerator GetEnumerator() { return fields.GetEnumerator(); }
@@ -470,8 +462,6 @@ namespace Microsoft.SharePoint
         private readonly string id;
 
         public SPContentTypeId(string id) { this.id = id; }
-
-        public bool IsChildOf(SPContentTypeId parent) { return id.StartsWith(parent.id, StringComparison.OrdinalIgnoreCase); }
 
         public override string ToString() { return id; }
     }
@@ -641,8 +631,6 @@ namespace Microsoft.SharePoint
         public string BdcFieldName { get { return FarmStore.Attr(Definition, "BdcField"); } }
 
         public string RelatedField { get { return FarmStore.Attr(Definition, "RelatedField"); } }
-
-        public string SystemInstanceName { get { return FarmStore.Attr(Definition, "SystemInstance"); } }
 
         public string[] GetSecondaryFieldsNames()
         {

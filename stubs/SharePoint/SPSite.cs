@@ -202,8 +202,6 @@ namespace Microsoft.SharePoint
 
         public SPUserCollection AllUsers { get { return new SPUserCollection(this, null); } }
 
-        public SPUserCollection SiteUsers { get { return AllUsers; } }
-
         public SPGroupCollection Groups { get { return new SPGroupCollection(this); } }
 
         public SPGroupCollection SiteGroups { get { return new SPGroupCollection(this); } }

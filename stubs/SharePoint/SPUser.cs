@@ -227,7 +227,6 @@ namespace Microsoft.SharePoint
             DisplayName = displayName;
             Email = email;
             IsSharePointGroup = isSharePointGroup;
-            PrincipalType = isSharePointGroup ? SPPrincipalType.SharePointGroup : SPPrincipalType.User;
         }
 
         public int PrincipalId { get; private set; }
@@ -235,6 +234,5 @@ namespace Microsoft.SharePoint
         public string DisplayName { get; private set; }
         public string Email { get; private set; }
         public bool IsSharePointGroup { get; private set; }
-        public SPPrincipalType PrincipalType { get; private set; }
     }
 }

@@ -173,9 +173,7 @@ namespace Microsoft.SharePoint
 
     public partial class SPFeature
     {
-        internal SPFeature(Guid id) { DefinitionId = id; }
-
-        public Guid DefinitionId { get; private set; }
+        internal SPFeature(Guid id) { }
     }
 
     public partial class SPListCollection

@@ -10,9 +10,7 @@ namespace Microsoft.SharePoint.WebPartPages
     [AttributeUsage(AttributeTargets.Property)]
     public sealed class FriendlyNameAttribute : Attribute
     {
-        public FriendlyNameAttribute(string FriendlyName) { this.FriendlyName = FriendlyName; }
-
-        public string FriendlyName { get; private set; }
+        public FriendlyNameAttribute(string FriendlyName) { }
     }
 
     /// <summary>Whether a web part property is kept per user, for all users, or not at all.</summary>
