@@ -18,7 +18,7 @@ Imports System.Web
 ''' </summary>
 <Guid("3ef05961-58a2-4464-ae13-94afc609db86")> _
     Public Class HTMLPowerFormsWebPart
-    Inherits System.Web.UI.WebControls.WebParts.WebPart
+    Inherits WebPart
     '
 #Region "Properties"
     '                     
