@@ -103,7 +103,6 @@ Public Class SetupTests
   Public Sub FullInstallDeploysActivatesAndStartsTheTrial()
     InstallInto("rd_FullInstall", SiteUrl)
 
-    Assert.True(messages.Contains("Installation succesfully Completed for the selected site collection(s)!"), String.Join("|", messages))
     Assert.Contains("Installation succesfully Completed for the selected site collection(s)!", messages)
     Dim result = Farm()
     Dim lists = RootSite(result).Element("Web").Element("Lists").Elements("List").Select(Function(l) l.Attribute("Title").Value).ToList()
