@@ -21,7 +21,7 @@ namespace BELRELIO.PowerWebForms
                 {
                     for (int Fileno = 0; Fileno < Request.Files.Count; Fileno++)
                     {
-                        string sKey = Request.Files.AllKeys[0].Substring("attachments_".Length);
+                        string sKey = Request.Files.AllKeys[Fileno].Substring("attachments_".Length);
                         HttpPostedFile file = Request.Files[Fileno];
                         byte[] data = (new BinaryReader(file.InputStream)).ReadBytes((int)file.InputStream.Length);
                         string sTarget = Server.MapPath(".") + "\\Log\\" + sKey + "_" + Path.GetFileName(file.FileName);
@@ -59,10 +59,10 @@ namespace BELRELIO.PowerWebForms
                             }
                             catch (Exception){}
                         }
-                        Response.End();
                     }
 
                 }
+                Response.End();
             }
         }
 

@@ -2951,7 +2951,7 @@ namespace BELRELIO.PowerWebForms
                     IgnoreBlank = false,
                     Clause = "AND"
                 };
-                ListItemCollectionResult res = IntLoad(confListUrl, confListName, new SearchSpec[] { titleSpec }, new string[] { "ID", "Metadata" }, "", "", false, 0, false);
+                ListItemCollectionResult res = IntLoad(confListUrl, confListName, new SearchSpec[] { titleSpec }, new string[] { "ID", "Metadata", "ListUrl", "ListName" }, "", "", false, 0, false);
                 if (!string.IsNullOrEmpty(res.ErrorMessage))
                 {
                     return new FormTemplateResult()

@@ -135,6 +135,7 @@ namespace BELRELIO.PowerWebForms.Tests
 
                 XElement dashboard = farm.Soap("PWFDataServices.asmx", Ns, "GetDashboardDesign", "<confListUrl>" + farm.Url + "</confListUrl><confListName>" + Conf + "</confListName><name>Tasks.Item</name>");
                 Assert.Equal(id, Value(dashboard, "CustomizationId"));
+                Assert.Equal("Tasks", (string)dashboard.Descendants(XName.Get("MossList", Ns)).Single().Attribute("Title"));
                 Assert.Equal("true", Value(dashboard, "LicenseIsTrial"));
             }
         }
@@ -248,6 +249,9 @@ namespace BELRELIO.PowerWebForms.Tests
                 string form = "application/x-www-form-urlencoded";
 
                 Assert.Contains("<h1>Task 1</h1>", farm.Post(page, form, "action=print&xsl=" + Uri.EscapeDataString(xslt) + "&data=" + Uri.EscapeDataString("<Form Title='Task 1' />"), null));
+                string design = Value(farm.Soap("PWFDataServices.asmx", Ns, "GetFormDesignXML", "<template><Controls><FormControl><Name>txt_Status</Name><ControlType>TextBox</ControlType>"
+                    + "<TargetFieldName>Status</TargetFieldName><Value>Open</Value></FormControl></Controls></template>"), "Result");
+                Assert.Matches(@"<th>Status</th>\s*<td>Open</td>", farm.Post(page, form, "action=print&data=" + Uri.EscapeDataString(design), null));
                 Assert.Equal("<b>Hello</b>", farm.Post(page, form, "action=print_html&data=" + Uri.EscapeDataString("<b>Hello</b>"), null));
 
                 string excel = farm.Post(page, form, "action=excel_export&pwfexcelexportsheetname=Tasks"

@@ -239,11 +239,12 @@ namespace BELRELIO.PowerWebForms.Tests
                     "SYS_ATTACHMENTS_TO_DELETE", "posted.txt" });
                 Assert.Empty(StoredItem(farm, "Orders", 2).Elements("Attachments").Elements());
 
-                string log = Path.Combine(farm.Folder, "root", ServedFarm.Layouts, "Log", "K1_temp.txt");
-                farm.PostForm(ServedFarm.Layouts + "Controller1.aspx", new string[0], "attachments_K1", "temp.txt", "temporary");
-                Assert.Equal("temporary", File.ReadAllText(log));
-                farm.PostForm(ServedFarm.Layouts + "Controller1.aspx", new[] { "filenames_K1", "temp.txt" });
-                Assert.False(File.Exists(log));
+                string log = Path.Combine(farm.Folder, "root", ServedFarm.Layouts, "Log");
+                farm.PostForm(ServedFarm.Layouts + "Controller1.aspx", new string[0], "attachments_K2", "b.txt", "bee", "attachments_K3", "c.txt", "sea");
+                Assert.Equal("bee", File.ReadAllText(Path.Combine(log, "K2_b.txt")));
+                Assert.Equal("sea", File.ReadAllText(Path.Combine(log, "K3_c.txt")));
+                farm.PostForm(ServedFarm.Layouts + "Controller1.aspx", new[] { "filenames_K2", "b.txt", "filenames_K3", "c.txt" });
+                Assert.Empty(Directory.GetFiles(log, "K*"));
             }
         }
 
