@@ -287,7 +287,8 @@ namespace Microsoft.SharePoint
             get { return FileSystemObjectType == SPFileSystemObjectType.Folder ? new SPFolder(Web, list.RootServerRelativeUrl + "/" + (Dir == "" ? "" : Dir + "/") + Name) : null; }
         }
 
-        public SPModerationInformation ModerationInformation { get { return new SPModerationInformation(this); } }
+        /// <summary>Null where the list has no content approval (EnableModeration).</summary>
+        public SPModerationInformation ModerationInformation { get { return list.EnableModeration ? new SPModerationInformation(this) : null; } }
 
         internal void SetPending(string name, string value) { pending[name] = value; }
 

@@ -19,22 +19,20 @@ namespace Microsoft.SharePoint
             get { return FarmStore.Child(FarmStore.Root, "WebApplications").Elements("WebApplication"); }
         }
 
-        /// <summary>The web application of the URL's host and port; a farm with other addresses answers with its first
-        /// web application (as an alternate access mapping would).</summary>
+        /// <summary>The web application whose URL, or one of its alternate access mappings (AlternateUrl Url children),
+        /// has the URL's scheme, host and port; null when none has.</summary>
         internal static XElement WebApplication(Uri uri)
         {
-            XElement found = WebApplications.FirstOrDefault(w => Uri.Compare(new Uri(FarmStore.Attr(w, "Url")), uri, UriComponents.SchemeAndServer, UriFormat.Unescaped, StringComparison.OrdinalIgnoreCase) == 0);
-            return found ?? WebApplications.FirstOrDefault();
+            return WebApplications.FirstOrDefault(w => new[] { w }.Concat(w.Elements("AlternateUrl")).Any(a =>
+                Uri.Compare(new Uri(FarmStore.Attr(a, "Url")), uri, UriComponents.SchemeAndServer, UriFormat.Unescaped, StringComparison.OrdinalIgnoreCase) == 0));
         }
 
+        /// <summary>The absolute http(s) URL; any other (relative, empty) names no web application.</summary>
         internal static Uri ToUri(string url)
         {
             if (Uri.TryCreate(url, UriKind.Absolute, out Uri absolute) && (absolute.Scheme == Uri.UriSchemeHttp || absolute.Scheme == Uri.UriSchemeHttps))
                 return absolute;
-            XElement first = WebApplications.FirstOrDefault();
-            if (first == null)
-                throw new System.IO.FileNotFoundException("The farm holds no web application for " + url + ".");
-            return new Uri(new Uri(FarmStore.Attr(first, "Url")), url);
+            throw new System.IO.FileNotFoundException("The Web application at " + url + " could not be found.");
         }
 
         internal static string PathOf(Uri uri)
@@ -111,6 +109,8 @@ namespace Microsoft.SharePoint
         public SPSite(string requestUrl)
         {
             uri = SPAddress.ToUri(requestUrl);
+            if (SPAddress.WebApplication(uri) == null)
+                throw new System.IO.FileNotFoundException("The Web application at " + requestUrl + " could not be found.");
             XElement element = SPAddress.Site(uri);
             if (element == null)
                 throw new System.IO.FileNotFoundException("The site " + requestUrl + " could not be found in the Web application.");
@@ -224,13 +224,13 @@ namespace Microsoft.SharePoint
         }
 
         /// <summary>The site user of that login (or name or e-mail); a person of the farm's directory
-        /// (its user profiles) becomes a site user on first use.</summary>
+        /// (its user profiles) becomes a site user on first use; an empty name is refused.</summary>
         public SPUser EnsureUser(string logonName)
         {
             SPUser user = SPUser.Find(this, logonName);
             if (user != null)
                 return user;
-            XElement person = UserProfilesOf().FirstOrDefault(p => SPUser.Matches(FarmStore.Attr(p, "AccountName"), logonName)
+            XElement person = string.IsNullOrEmpty(logonName) ? null : UserProfilesOf().FirstOrDefault(p => SPUser.Matches(FarmStore.Attr(p, "AccountName"), logonName)
                 || string.Equals(SPUser.ProfileValue(p, "PreferredName"), logonName, StringComparison.OrdinalIgnoreCase)
                 || string.Equals(SPUser.ProfileValue(p, "WorkEmail"), logonName, StringComparison.OrdinalIgnoreCase));
             if (person == null)

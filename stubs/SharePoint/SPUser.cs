@@ -42,8 +42,11 @@ namespace Microsoft.SharePoint
             return bar >= 0 && string.Equals(login.Substring(bar + 1), wanted, StringComparison.OrdinalIgnoreCase);
         }
 
+        /// <summary>The site user of that login, name or e-mail; an empty name is nobody's.</summary>
         internal static SPUser Find(SPWeb web, string logonName)
         {
+            if (string.IsNullOrEmpty(logonName))
+                return null;
             XElement element = FarmStore.Child(web.SiteElement, "Users").Elements("User").FirstOrDefault(u => Matches(FarmStore.Attr(u, "LoginName"), logonName))
                 ?? FarmStore.Child(web.SiteElement, "Users").Elements("User").FirstOrDefault(u =>
                     string.Equals(FarmStore.Attr(u, "Name"), logonName, StringComparison.OrdinalIgnoreCase) || string.Equals(FarmStore.Attr(u, "Email"), logonName, StringComparison.OrdinalIgnoreCase));

@@ -280,7 +280,7 @@ namespace BELRELIO.PowerWebForms.Tests
         [Fact]
         public void ControllerRendersTheInlineCustomizationAndTheRequestValues()
         {
-            // the page loads the design of the list "PWF1" from its own fixed site, which the farm answers
+            // the page loads the design of the list "PWF1" from its own fixed site, an alternate address of the seed's web application
             using (var farm = Serve(edit: f => f.Descendants("Lists").First().Add(new XElement("List", new XAttribute("Id", Guid.NewGuid()), new XAttribute("Title", "PWF1")))))
             {
                 string page = farm.Get(ServedFarm.Layouts + "BELRELIOPowerWebFormsController.aspx?_InLineCustomization=1&ContentTypeId=0x01&VersionNo=3&RootFolder=/Lists/PWF1/Sub&Type=1");
