@@ -1459,6 +1459,7 @@ Public Class Form1
                 Log("Error: Site collection with url " & CommandLineSiteCollectionURL & " not found", True, True)
                 Me.Close()
                 Application.Exit()
+                Exit Sub
             End If
 
             ' Unattended runs always agree to the EULA and use a purchased licence from the
@@ -1467,6 +1468,7 @@ Public Class Form1
             rd_ValidLicence.Checked = True
             AddToListView("Preloading license...")
             InitCommandLineLicense()
+            If Me.IsDisposed Then Exit Sub
             ShowInstallTab()
             Me.Refresh()
             AddToListView("Preparing unattended installation...")

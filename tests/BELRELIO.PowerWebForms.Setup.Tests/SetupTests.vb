@@ -12,12 +12,13 @@ Public Class SetupTests
   Private Const SiteUrl As String = "http://127.0.0.1:8080"
   Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "setup-test-" & Guid.NewGuid().ToString("N"))
   Private ReadOnly farmFile As String = Path.Combine(folder, "farm.xml")
+  Private ReadOnly repository As String
   Private ReadOnly messages As New List(Of String)
   Private form As Form1
   Private ReadOnly closer As New Timer With {.Interval = 100}
 
   Public Sub New()
-    Prepare(folder, farmFile)
+    repository = Prepare(folder, farmFile)
   End Sub
 
   ''' <summary>A hive with stsadm in its BIN, the farm and hive named for this process, the stand-in tools on PATH, and
@@ -217,22 +218,41 @@ Public Class SetupTests
     Assert.Equal({"BELRELIO_PF_ERROR", "BELRELIO_PF_DEBUG"}, webConfig.Element("appSettings").Elements("add").Select(Function(a) a.Attribute("key").Value))
   End Sub
 
+  ''' <summary>Runs the exe unattended with its window hidden, into the site with the licence file given, until it ends;
+  ''' returns the log.</summary>
+  Private Function RunUnattended(site As String, licenceFile As String, options As String) As String
+    Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BELRELIO.PowerWebForms.Setup.exe")
+    Dim start As New ProcessStartInfo("mono", """" & exe & """ -Mode UNATTENDED -SiteCollectionURL " & site & " -ActivationCode 0608AFA4-176B-430B-A4D4-B78D2B0BBD5D -LicensePath """ & licenceFile & """ -CustomLogPath """ & folder & """ -WindowVisibility HIDDEN" & options) With {.UseShellExecute = False}
+    start.EnvironmentVariables("MONO_IOMAP") = "all"
+    Using setup As Process = Process.Start(start)
+      Dim ended As Boolean = setup.WaitForExit(180000)
+      If Not ended Then setup.Kill()
+      Assert.True(ended)
+    End Using
+    Return IO.File.ReadAllText(Path.Combine(folder, "BELRELIOPowerFormsInstallationLOG_" & Now.ToString("yyyyMMdd") & ".log"))
+  End Function
+
   <Fact>
   Public Sub UnattendedInstallLogsAndSkipsWhatItIsTold()
     Dim licenceFile As String = Path.Combine(folder, "licence.belrelio")
     IO.File.WriteAllText(licenceFile, "trial")
-    Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BELRELIO.PowerWebForms.Setup.exe")
-    Dim start As New ProcessStartInfo("mono", """" & exe & """ -Mode UNATTENDED -SiteCollectionURL " & SiteUrl & " -ActivationCode 0608AFA4-176B-430B-A4D4-B78D2B0BBD5D -LicensePath """ & licenceFile & """ -CustomLogPath """ & folder & """ -WindowVisibility HIDDEN -SkipWebConfigModifications -SkipWebPartUpload") With {.UseShellExecute = False}
-    start.EnvironmentVariables("MONO_IOMAP") = "all"
-    Using setup As Process = Process.Start(start)
-      Assert.True(setup.WaitForExit(180000))
-    End Using
+    Dim log As String = RunUnattended(SiteUrl, licenceFile, " -SkipWebConfigModifications -SkipWebPartUpload")
 
-    Dim log As String = IO.File.ReadAllText(Path.Combine(folder, "BELRELIOPowerFormsInstallationLOG_" & Now.ToString("yyyyMMdd") & ".log"))
     Assert.Contains("Installation succesfully Completed for the selected site collection(s)!", log)
     Dim result = Farm()
     Assert.NotNull(RootSite(result).Element("Features"))
     Assert.False(RootSite(result).Descendants("List").Any(Function(l) l.Attribute("Title").Value = "Web Part Gallery"))
     Assert.False(Directory.Exists(Path.Combine(folder, "VirtualDirectories")))
+  End Sub
+
+  <Fact>
+  Public Sub UnattendedSetupEndsWithItsErrorOnAnUnknownSiteOrAnUnreadableLicenceFile()
+    Dim licenceFile As String = Path.Combine(folder, "licence.belrelio")
+    IO.File.WriteAllText(licenceFile, "trial")
+    IO.File.Copy(Path.Combine(repository, "stubs", "SharePoint", "farm.xml"), farmFile)
+
+    Assert.Contains("Error: Site collection with url " & SiteUrl & "/nosuch not found", RunUnattended(SiteUrl & "/nosuch", licenceFile, ""))
+    Assert.Contains("Error reading licence file: ", RunUnattended(SiteUrl, Path.Combine(folder, "missing.belrelio"), ""))
+    Assert.Equal(IO.File.ReadAllText(Path.Combine(repository, "stubs", "SharePoint", "farm.xml")), IO.File.ReadAllText(farmFile))
   End Sub
 End Class
