@@ -195,5 +195,8 @@ Public Class DemoTests
 
     Dim unknown As String = Text.RegularExpressions.Regex.Replace(ActionLink(restored, "RegisterDisplay"), "listId=[^&]*", "listId=" & Guid.NewGuid().ToString())
     Assert.Contains("List does not exist.", [Get](WebRequest.Create(unknown)))
+
+    Dim library As String = [Get](WebRequest.Create(siteUrl & "/BELRELIO PowerForms Binaries/Forms/DispForm.aspx"))
+    Assert.Contains("data-menuitemid=""BELRELIO.PowerWebForms.RibbonActions.RibbonActionsGroup.mnu_DisplayActions.Button1_Menu""", library)
   End Sub
 End Class

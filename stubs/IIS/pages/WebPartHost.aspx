@@ -31,7 +31,7 @@
         }
         Title = form;
 
-        string tab = "Ribbon." + (list is SPDocumentLibrary ? "DocLibListForm" : "ListForm") + "." + (form == "DispForm" ? "Display" : "Edit");
+        string tab = "Ribbon." + (form == "DispForm" ? "ListForm.Display" : (list is SPDocumentLibrary ? "DocLibListForm" : "ListForm") + ".Edit");
         string[] groups = form == "DispForm" ? new[] { "Manage", "Actions", "Commit" } : new[] { "Commit", "Clipboard", "Actions", "SpellCheck" };
         var markup = new StringBuilder("<div id=\"" + tab + "\" class=\"ms-cui-tabBody\">");
         foreach (string group in groups)
