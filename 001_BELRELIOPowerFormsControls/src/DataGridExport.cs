@@ -176,11 +176,11 @@ namespace BELRELIO.PowerForms.Controls
                                 {
                                     if (_txt != "")
                                     {
-                                        _txt = _binding.Converter.Convert(_txt, typeof(string), _binding.ConverterParameter, _binding.ConverterCulture).ToString();
+                                        _txt = (_binding.Converter.Convert(_txt, typeof(string), _binding.ConverterParameter, _binding.ConverterCulture) ?? "").ToString();
                                     }
                                     else
                                     {
-                                        _txt = _binding.Converter.Convert(row, typeof(string), _binding.ConverterParameter, _binding.ConverterCulture).ToString();
+                                        _txt = (_binding.Converter.Convert(row, typeof(string), _binding.ConverterParameter, _binding.ConverterCulture) ?? "").ToString();
                                     }
                                 }
                             }
