@@ -123,7 +123,7 @@ namespace BELRELIO.PowerWebForms
             {
                 Name = propName,
                 Value = value,
-                SerializeAs = GetSerializeAs(value)
+                SerializeAs = value == null ? SerializeAsValues.TypeOfString : GetSerializeAs(value)
             });
         }
 
