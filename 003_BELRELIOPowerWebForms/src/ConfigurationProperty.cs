@@ -232,9 +232,9 @@ namespace BELRELIO.PowerWebForms
                     {
                         if (value is Array)
                         {
-                            foreach (double sVal in (value as Array))
+                            foreach (object oVal in (value as Array))
                             {
-                                lst.Add(sVal);
+                                lst.Add(Convert.ToDouble(oVal, ci));
                             }
                         }
                         else if (value is string)
@@ -534,7 +534,7 @@ namespace BELRELIO.PowerWebForms
             if (!valuesOnly) xml.Append("IsRequired=\"" + (IsRequired ? "True" : "False") + "\" ");
             if (!valuesOnly && IsMultiProperty) xml.Append("IsMultiProperty=\"" + (IsMultiProperty ? "True" : "False") + "\" ");
             if (!valuesOnly && !string.IsNullOrEmpty(StaticValues)) xml.Append("StaticValues=\"" + Utils.ClearXml(StaticValues) + "\" ");
-            if (Multiline) value = value.Replace("\r", "\\n");
+            if (Multiline) value = value.Replace("\r\n", "\n").Replace("\r", "\n").Replace("\n", "\\n");
             if (!string.IsNullOrEmpty(value)) xml.Append("Value=\"" + Utils.ClearXml(value) + "\" ");
             xml.Append(" >");
 

@@ -20,5 +20,18 @@ namespace BELRELIO.PowerWebForms.Tests
             loaded.Deserialize(bag.Serialize(false));
             Assert.Equal(120, loaded.GetIntValue("Grid/Columns/Width"));
         }
+
+        [Fact]
+        public void LineBreaksAndNumberArraysKeepTheirValues()
+        {
+            var bag = new ConfigurationBag();
+            bag.Add(new ConfigurationProperty { Name = "Note", Multiline = true, Value = "a\r\nb\nc" });
+            bag.Add(new ConfigurationProperty { Name = "Widths", SerializeAs = SerializeAsValues.TypeOfDoubleArray, Value = new object[] { 1, 2.5 } });
+            Assert.Equal(new[] { 1.0, 2.5 }, (double[])bag.GetValue("Widths"));
+
+            var loaded = new ConfigurationBag();
+            loaded.Deserialize(bag.Serialize(false));
+            Assert.Equal("a\nb\nc", loaded.GetStringValue("Note"));
+        }
     }
 }

@@ -230,9 +230,9 @@ namespace BELRELIO.PowerForms.Core.ControlConfiguration
                     {
                         if (value is Array)
                         {
-                            foreach (double sVal in (value as Array))
+                            foreach (object oVal in (value as Array))
                             {
-                                lst.Add(sVal);
+                                lst.Add(Convert.ToDouble(oVal, ci));
                             }
                         }
                         else if (value is string)
@@ -529,7 +529,7 @@ namespace BELRELIO.PowerForms.Core.ControlConfiguration
             if (!valuesOnly) xml.Append("IsRequired=\"" + (IsRequired ? "True" : "False") + "\" ");
             if (!valuesOnly && IsMultiProperty) xml.Append("IsMultiProperty=\"" + (IsMultiProperty ? "True" : "False") + "\" ");
             if (!valuesOnly && !string.IsNullOrEmpty(StaticValues)) xml.Append("StaticValues=\"" + Lib.Utils.ClearXml(StaticValues) + "\" ");
-            if (Multiline) value = value.Replace("\r", "\\n");
+            if (Multiline) value = value.Replace("\r\n", "\n").Replace("\r", "\n").Replace("\n", "\\n");
             if (!string.IsNullOrEmpty(value)) xml.Append("Value=\"" + Lib.Utils.ClearXml(value) + "\" ");
             xml.Append(" >");
 
