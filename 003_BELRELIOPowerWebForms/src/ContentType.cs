@@ -50,6 +50,7 @@ namespace BELRELIO.PowerWebForms
             // SPContentType.Name following the thread's UI culture, and CurrentCulture is switched
             // along with it.
             CultureInfo c = Thread.CurrentThread.CurrentUICulture;
+            CultureInfo fc = Thread.CurrentThread.CurrentCulture;
 
             // set ID to US culture
             ID = ct.Id.ToString();
@@ -66,20 +67,20 @@ namespace BELRELIO.PowerWebForms
 
             // restore previous culture
             Thread.CurrentThread.CurrentUICulture = c;
-            Thread.CurrentThread.CurrentCulture = c;
+            Thread.CurrentThread.CurrentCulture = fc;
 
             IsFolder = Utils.IsFolderContentType(ct);
         }
 
         /// <summary>
-        /// Returns the name read under en-US, then sets both thread cultures back to the saved UI
-        /// culture.
+        /// Returns the name read under en-US, then sets both thread cultures back to the saved ones.
         /// </summary>
         static public string GetUSName(SPContentType ct)
         {
             string s = ct.Name;
 
             CultureInfo c = Thread.CurrentThread.CurrentUICulture;
+            CultureInfo fc = Thread.CurrentThread.CurrentCulture;
 
             // set name to US culture
             Thread.CurrentThread.CurrentUICulture = new CultureInfo("en-US");
@@ -88,7 +89,7 @@ namespace BELRELIO.PowerWebForms
 
             // restore previous culture
             Thread.CurrentThread.CurrentUICulture = c;
-            Thread.CurrentThread.CurrentCulture = c;
+            Thread.CurrentThread.CurrentCulture = fc;
 
             return USName;
         }
