@@ -7,6 +7,7 @@ using System.Web.UI.WebControls;
 using System.Web.UI.HtmlControls;
 using System.IO;
 using Microsoft.SharePoint;
+using Microsoft.SharePoint.Utilities;
 
 namespace BELRELIO.PowerWebForms
 {
@@ -81,7 +82,7 @@ namespace BELRELIO.PowerWebForms
                     CUSTOMIZATION = "null";
             }
 
-            if (Page.IsPostBack)
+            if (Page.IsPostBack && SPUtility.ValidateFormDigest())
             {
                 // CREATE OR UPDATE ITEM ON LIST
 

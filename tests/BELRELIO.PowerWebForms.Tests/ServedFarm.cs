@@ -142,6 +142,14 @@ namespace BELRELIO.PowerWebForms.Tests
             return Read(request);
         }
 
+        /// <summary>The security digest (__REQUESTDIGEST) that a served page gives its form.</summary>
+        public string Digest()
+        {
+            string page = Get(Layouts + "BELRELIOPowerWebFormsController.aspx");
+            int start = page.IndexOf("value=\"", page.IndexOf("name=\"__REQUESTDIGEST\"")) + 7;
+            return WebUtility.HtmlDecode(page.Substring(start, page.IndexOf('"', start) - start));
+        }
+
         /// <summary>A multipart/form-data post of form fields (name, value pairs) and files (field name, file name, text).</summary>
         public string PostForm(string path, string[] fields, params string[] files)
         {

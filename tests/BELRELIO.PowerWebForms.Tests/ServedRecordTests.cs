@@ -223,19 +223,27 @@ namespace BELRELIO.PowerWebForms.Tests
         {
             using (var farm = new ServedFarm(Customers + Orders + Documents))
             {
-                string uploader = farm.PostForm(ServedFarm.Layouts + "Uploader.aspx", new[] { "FORM_ID", "F1", "SYS_LIST_URL_F1", farm.Url, "SYS_LIST_NAME_F1", "Orders", "SYS_ID_F1", "1",
+                // a post without the security digest of a page of the farm changes nothing
+                farm.PostForm(ServedFarm.Layouts + "Uploader.aspx", new[] { "FORM_ID", "F1", "SYS_LIST_URL_F1", farm.Url, "SYS_LIST_NAME_F1", "Orders", "SYS_ID_F1", "1",
+                    "SYS_ATTACHMENTS_TO_DELETE_F1", "note.txt" });
+                farm.PostForm(ServedFarm.Layouts + "BELRELIOPowerWebFormsController.aspx", new[] { "__EVENTTARGET", "", "SYS_LIST_URL", farm.Url, "SYS_LIST_NAME", "Orders", "SYS_ID", "1",
+                    "SYS_ATTACHMENTS_TO_DELETE", "note.txt" });
+                Assert.Equal("note.txt", (string)StoredItem(farm, "Orders", 1).Element("Attachments").Element("Attachment").Attribute("Name"));
+
+                string digest = farm.Digest();
+                string uploader = farm.PostForm(ServedFarm.Layouts + "Uploader.aspx", new[] { "__REQUESTDIGEST", digest, "FORM_ID", "F1", "SYS_LIST_URL_F1", farm.Url, "SYS_LIST_NAME_F1", "Orders", "SYS_ID_F1", "1",
                     "SYS_ATTACHMENTS_TO_DELETE_F1", "note.txt" }, "SYS_FILES_F1", "new.txt", "new");
                 Assert.Contains("form.OnFileHandlingCompleted();", uploader);
                 Assert.Equal(new[] { "new.txt" }, StoredItem(farm, "Orders", 1).Element("Attachments").Elements().Select(a => (string)a.Attribute("Name")).ToArray());
-                string library = farm.PostForm(ServedFarm.Layouts + "Uploader.aspx", new[] { "FORM_ID", "F1", "CONTROL", "C1", "URL_F1_C1", farm.Url, "LIST_F1_C1", "Documents",
+                string library = farm.PostForm(ServedFarm.Layouts + "Uploader.aspx", new[] { "__REQUESTDIGEST", digest, "FORM_ID", "F1", "CONTROL", "C1", "URL_F1_C1", farm.Url, "LIST_F1_C1", "Documents",
                     "VALUE_F1_C1_COUNT", "2", "FIELDNAME_F1_C1_0", "_prefix", "VALUE_F1_C1_0", "up-", "FIELDNAME_F1_C1_1", "Title", "VALUE_F1_C1_1", "Sent" }, "FILE_ADD_F1_C1", "doc.txt", "doc");
                 Assert.Contains("OnUploadCompleted('', '2')", library);
                 Assert.Equal("up-doc.txt", Stored(farm, "Documents", 2, "FileLeafRef"));
 
-                farm.PostForm(ServedFarm.Layouts + "BELRELIOPowerWebFormsController.aspx", new[] { "__EVENTTARGET", "", "SYS_LIST_URL", farm.Url, "SYS_LIST_NAME", "Orders", "SYS_ID", "2",
+                farm.PostForm(ServedFarm.Layouts + "BELRELIOPowerWebFormsController.aspx", new[] { "__REQUESTDIGEST", digest, "__EVENTTARGET", "", "SYS_LIST_URL", farm.Url, "SYS_LIST_NAME", "Orders", "SYS_ID", "2",
                     "SYS_ATTACHMENTS_TO_DELETE", "" }, "file1", "posted.txt", "posted");
                 Assert.Equal("posted.txt", (string)StoredItem(farm, "Orders", 2).Element("Attachments").Element("Attachment").Attribute("Name"));
-                farm.PostForm(ServedFarm.Layouts + "BELRELIOPowerWebFormsController.aspx", new[] { "__EVENTTARGET", "", "SYS_LIST_URL", farm.Url, "SYS_LIST_NAME", "Orders", "SYS_ID", "2",
+                farm.PostForm(ServedFarm.Layouts + "BELRELIOPowerWebFormsController.aspx", new[] { "__REQUESTDIGEST", digest, "__EVENTTARGET", "", "SYS_LIST_URL", farm.Url, "SYS_LIST_NAME", "Orders", "SYS_ID", "2",
                     "SYS_ATTACHMENTS_TO_DELETE", "posted.txt" });
                 Assert.Empty(StoredItem(farm, "Orders", 2).Elements("Attachments").Elements());
 

@@ -85,6 +85,7 @@
 <head runat="server"><title></title></head>
 <body>
 <form id="aspnetForm" runat="server">
+    <SharePoint:FormDigest runat="server" />
     <div id="s4-ribbonrow"><SharePoint:SPRibbon ID="Ribbon" runat="server" /></div>
     <menu type="ServerMenu" id="ActionsMenu"><SharePoint:FeatureMenuTemplate runat="server" Location="Microsoft.SharePoint.StandardMenu" GroupId="ActionsMenu" /></menu>
     <div id="s4-workspace">

@@ -1,6 +1,7 @@
 // Stand-in for Microsoft.SharePoint.Utilities: e-mail through System.Net.Mail into the pickup folder that the
 // farm file's OutgoingMail element names, the hive folder (SHAREPOINT_HIVE), people search over the site
-// collection's users and groups and the farm's user profiles, and SharePoint's URL character rules.
+// collection's users and groups and the farm's user profiles, the check of a post's security digest, and SharePoint's
+// URL character rules.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -20,6 +21,13 @@ namespace Microsoft.SharePoint.Utilities
             if (string.IsNullOrEmpty(hive))
                 hive = Path.Combine(Path.GetTempPath(), "sharepoint-hive");
             return string.IsNullOrEmpty(subdir) ? hive : Path.Combine(hive, subdir.Replace('\\', Path.DirectorySeparatorChar).TrimStart(Path.DirectorySeparatorChar));
+        }
+
+        /// <summary>Whether the posted form carries a valid security digest (the __REQUESTDIGEST field that the
+        /// FormDigest control writes).</summary>
+        public static bool ValidateFormDigest()
+        {
+            return Microsoft.SharePoint.WebControls.FormDigest.IsValid();
         }
 
         /// <summary>Sends the mail through the farm's outgoing mail settings (OutgoingMail PickupFolder, From);

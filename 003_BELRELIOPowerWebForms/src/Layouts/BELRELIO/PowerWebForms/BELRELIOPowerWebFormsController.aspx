@@ -1,9 +1,11 @@
 <%@ Page Language="C#" Inherits="BELRELIO.PowerWebForms.Form" %>
+<%@ Register TagPrefix="SharePoint" Namespace="Microsoft.SharePoint.WebControls" Assembly="Microsoft.SharePoint" %>
 <!DOCTYPE html>
 <html>
 <head><title>PowerWebForms</title></head>
 <body>
   <form id="form1" runat="server" enctype="multipart/form-data">
+    <SharePoint:FormDigest runat="server" />
     <div id="div_PF_Main" runat="server"></div>
     <div id="pf_Error"><%= ErrorMessage %></div>
   </form>
