@@ -296,7 +296,7 @@ namespace BELRELIO.PowerWebForms
 
 
             // Sections are gathered into a separate buffer while tabs are written. Tab elements
-            // stay empty and sections go in a sibling Sections element, linked to their tab
+            // hold only their HTML template and sections go in a sibling Sections element, linked to their tab
             // through ParentTab.
             StringBuilder xSections = new StringBuilder();
             xRes.Append("  <Tabs>\n");
@@ -308,6 +308,12 @@ namespace BELRELIO.PowerWebForms
                 if (!string.IsNullOrEmpty(tab.ID))
                     xRes.Append("ID=\"" + Utils.ClearXml(tab.ID) + "\" ");
                 xRes.Append(" >\n");
+                if (!string.IsNullOrEmpty(tab.HTMLTemplate))
+                {
+                    xRes.Append("<HTMLTemplate>");
+                    xRes.Append(Utils.ClearXml(tab.HTMLTemplate));
+                    xRes.Append("</HTMLTemplate>\n");
+                }
                 xRes.Append("</Tab>\n");
 
                 foreach (FormSection item in tab.Sections)

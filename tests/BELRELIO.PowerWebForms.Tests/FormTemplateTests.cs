@@ -52,5 +52,16 @@ namespace BELRELIO.PowerWebForms.Tests
             Assert.Equal("Form_SaveRecord", translation.Name);
             Assert.Equal("Speichern \"jetzt\"", translation.Value);
         }
+
+        [Fact]
+        public void DashboardKeepsTheHtmlTemplatesOfItsTabs()
+        {
+            var dashboard = new Dashboard();
+            dashboard.Tabs.Add(new FormTab() { Header = "Overview", HTMLTemplate = "<div class=\"a\">x &amp; y</div>" });
+
+            var loaded = new Dashboard();
+            loaded.Deserialize(dashboard.Serialize());
+            Assert.Equal("<div class=\"a\">x &amp; y</div>", Assert.Single(loaded.Tabs).HTMLTemplate);
+        }
     }
 }
