@@ -2061,13 +2061,23 @@ namespace BELRELIO.PowerWebForms
             try
             {
                 ListItemCollectionResult loadRes = Load(ListUrl, ListIdOrName, Specs, new string[] { "ID" }, viewIdOrName, sortField, sortAscending, MaxCount);
+                if (!string.IsNullOrEmpty(loadRes.ErrorMessage))
+                {
+                    result.ErrorMessage = loadRes.ErrorMessage;
+                    return result;
+                }
                 foreach (var item in loadRes.ListItems)
                 {
-                    DeleteRecord(ListUrl, ListIdOrName, item);
+                    VoidResult delRes = DeleteRecord(ListUrl, ListIdOrName, item);
+                    if (!string.IsNullOrEmpty(delRes.ErrorMessage))
+                    {
+                        result.ErrorMessage = delRes.ErrorMessage;
+                    }
                 }
             }
-            catch (Exception)
+            catch (Exception delErr)
             {
+                result.ErrorMessage = delErr.Message;
             }
             return result;
         }
@@ -2130,10 +2140,15 @@ namespace BELRELIO.PowerWebForms
                         });
                     }
                 }
-                ds.DeleteRecords(targetUrl, targetList, specslist.ToArray(), viewIdOrName, sortField, sortAscending, maxCount);
+                var remoteRes = ds.DeleteRecords(targetUrl, targetList, specslist.ToArray(), viewIdOrName, sortField, sortAscending, maxCount);
+                if (remoteRes != null && !string.IsNullOrEmpty(remoteRes.ErrorMessage))
+                {
+                    result.ErrorMessage = remoteRes.ErrorMessage;
+                }
             }
-            catch (Exception)
+            catch (Exception delErr)
             {
+                result.ErrorMessage = delErr.Message;
             }
             return result;
         }

@@ -189,6 +189,7 @@ namespace BELRELIO.PowerWebForms.Tests
                 Assert.Equal("", Error(Soap(farm, "DeleteRecord", Call("Orders") + "<Item>" + Item("ID", "2") + "</Item>")));
                 Assert.Null(StoredItem(farm, "Orders", 2));
                 Assert.Equal("", Error(Soap(farm, "DeleteRecords", Call("Orders") + "<Specs>" + Spec("Status", "Open") + "</Specs><sortAscending>true</sortAscending><MaxCount>0</MaxCount>")));
+                Assert.NotEqual("", Error(Soap(farm, "DeleteRecords", Call("Nowhere") + "<Specs>" + Spec("Status", "Open") + "</Specs><sortAscending>true</sortAscending><MaxCount>0</MaxCount>")));
                 Assert.Equal(new[] { "O5" }, Titles(Soap(farm, "Load", Call("Orders") + "<Specs>" + Spec("Title", "O", "BeginsWith") + "</Specs><sortAscending>true</sortAscending><rowLimit>0</rowLimit>")));
             }
         }
