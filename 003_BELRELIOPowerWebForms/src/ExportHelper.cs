@@ -85,7 +85,7 @@ namespace BELRELIO.PowerWebForms
                     Dictionary<string, string> dataLine = data[j];
                     foreach (GridColumn column in columns)
                     {
-                        // A field missing from the row writes no Cell at all.
+                        // A field missing from the row writes an empty Cell.
                         if (dataLine.ContainsKey(column.field))
                         {
                             sb.Append("<Cell>");
@@ -107,6 +107,10 @@ namespace BELRELIO.PowerWebForms
                             sb.Append(sVal);
                             sb.Append("</Data>");
                             sb.Append("</Cell>");
+                        }
+                        else
+                        {
+                            sb.Append("<Cell/>");
                         }
                     }
                     sb.AppendLine("</Row>");

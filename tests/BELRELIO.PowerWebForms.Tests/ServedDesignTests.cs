@@ -256,11 +256,12 @@ namespace BELRELIO.PowerWebForms.Tests
 
                 string excel = farm.Post(page, form, "action=excel_export&pwfexcelexportsheetname=Tasks"
                     + "&pwfexcelexportcolumns=" + Uri.EscapeDataString("[{\"field\":\"Title\",\"title\":\"Task\"},{\"field\":\"Hours\",\"title\":\"Hours\"}]")
-                    + "&pwfexcelexportdata=" + Uri.EscapeDataString("[{\"Title\":\"A & B\",\"Hours\":\"3\"}]"), null);
+                    + "&pwfexcelexportdata=" + Uri.EscapeDataString("[{\"Title\":\"A & B\",\"Hours\":\"3\"},{\"Hours\":\"4\"}]"), null);
                 XNamespace ss = "urn:schemas-microsoft-com:office:spreadsheet";
                 XElement sheet = XElement.Parse(excel.Substring(excel.IndexOf("<Workbook"))).Element(ss + "Worksheet");
                 Assert.Equal("Tasks", (string)sheet.Attribute(ss + "Name"));
-                Assert.Equal(new[] { "Task", "Hours", "A & B", "3" }, sheet.Descendants(ss + "Data").Select(d => d.Value).ToArray());
+                Assert.Equal(new[] { "Task", "Hours", "A & B", "3", "4" }, sheet.Descendants(ss + "Data").Select(d => d.Value).ToArray());
+                Assert.Equal(new[] { "", "4" }, sheet.Descendants(ss + "Row").Last().Elements(ss + "Cell").Select(c => c.Value).ToArray());
             }
         }
 
