@@ -371,7 +371,7 @@ namespace BELRELIO.PowerWebForms
             int j = 0;
             for (int i = 0; i < arr.Length; i += 2) {
                 if (index == j) {
-                    return arr[i + 1];
+                    return (i + 1 < arr.Length) ? arr[i + 1] : "";
                 }
                 j++;
             }
