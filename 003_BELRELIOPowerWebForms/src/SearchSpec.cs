@@ -241,7 +241,7 @@ namespace BELRELIO.PowerWebForms
                 }
                 else if (!string.IsNullOrEmpty(Type) && Type.ToLower(Utils.CI_US) == "lookup")
                 {
-                    val = val.Replace("@", "<FieldRef Name='" + Utils.ClearXml(FieldName) + "' LookupId='TRUE' />" + "<Value Type='" + Utils.ClearXml(Type) + "'>" + Utils.ClearXml(FieldValue) + "</Value>");
+                    val = val.Replace("@", "<FieldRef Name='" + Utils.ClearXml(FieldName) + "' LookupId='TRUE' />" + ((Operator == "IsNull" || Operator == "IsNotNull") ? "" : "<Value Type='" + Utils.ClearXml(Type) + "'>" + Utils.ClearXml(FieldValue) + "</Value>"));
                 }
                 else
                 {
