@@ -134,7 +134,7 @@ namespace BELRELIO.PowerWebForms
                             terms = t.Terms;
                             if (!string.IsNullOrEmpty(termString))
                             {
-                                terms = t.GetTerms(termString, lcId, false, stringMatchOption, maxTerms, true);
+                                terms = t.GetTerms(termString, lcId, false, stringMatchOption, maxTerms, TermAvailableForTagging);
                             }
                             Utils.Debug("GetTermSetByTermSet: Terms (Anchor) found : " + terms.Count.ToString());
                         } 
@@ -142,7 +142,7 @@ namespace BELRELIO.PowerWebForms
                         {
                             if (!string.IsNullOrEmpty(termString))
                             {
-                                terms = termSet.GetTerms(termString, lcId, false, stringMatchOption, maxTerms, true);
+                                terms = termSet.GetTerms(termString, lcId, false, stringMatchOption, maxTerms, TermAvailableForTagging);
                             }
                             Utils.Debug("GetTermSetByTermSet: Terms found : " + terms.Count.ToString());
                         }
@@ -283,7 +283,7 @@ namespace BELRELIO.PowerWebForms
                         throw new InvalidOperationException("termStore: " + termStore + " does not exist");
                     }
                     StringMatchOption stringMatchOption = exactMatch ? StringMatchOption.ExactMatch : StringMatchOption.StartsWith;
-                    TermCollection terms = termeStore.GetTerms(termString, lcId, false, stringMatchOption, maxTerms, true, true, false);
+                    TermCollection terms = termeStore.GetTerms(termString, lcId, false, stringMatchOption, maxTerms, TermAvailableForTagging, true, false);
                     if (terms != null)
                     {
                         List<ListItem> items = new List<ListItem>();
