@@ -9,6 +9,7 @@ using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
 using Microsoft.SharePoint.Taxonomy;
 using Microsoft.SharePoint;
+using Microsoft.SharePoint.Utilities;
 
 
 
@@ -26,7 +27,7 @@ namespace BELRELIO.PowerWebForms
 
         protected void Page_Load(object sender, EventArgs e)
             {
-            if (Request.RequestType == "POST")
+            if (Request.RequestType == "POST" && SPUtility.ValidateFormDigest())
                 {
                 string form_id = Request["FORM_ID"] ?? "";
                 string control_id = Request["CONTROL"] ?? "";
