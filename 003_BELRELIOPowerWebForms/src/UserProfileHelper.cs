@@ -123,11 +123,12 @@ namespace BELRELIO.PowerWebForms
                             {
                                 // Go through all users
                                 Utils.Debug("Searching through all users");
+                                string[] filterFields = (FieldNames == null || FieldNames.Length == 0) ? FieldNames : FieldNames.Union(Specs.Select(s => s.FieldName)).ToArray();
                                 foreach (UserProfile up in profileManager)
                                 {
 
                                     bool add = true;
-                                    ListItem item = UserProfileToListItem(up, FieldNames);
+                                    ListItem item = UserProfileToListItem(up, filterFields);
                                     foreach (var spec in Specs)
                                     {
                                         // Go through all fields
@@ -178,7 +179,7 @@ namespace BELRELIO.PowerWebForms
                                             break;
                                     }
                                     if (add)
-                                        users.Add(item);
+                                        users.Add(UserProfileToListItem(up, FieldNames));
                                 }
                             }
                         }

@@ -87,6 +87,8 @@ namespace BELRELIO.PowerWebForms.Tests
         {
             XElement all = farm.Soap("PWFDataServices.asmx", Ns, "LoadUserProfiles", "<SiteUrl>" + farm.Url + "</SiteUrl><Specs><SearchSpec><FieldName>Department</FieldName><FieldValue>IT</FieldValue><Operator>Equals</Operator></SearchSpec></Specs>");
             Assert.Equal(new[] { "CONTOSO\\bob" }, Items(all).Select(i => Value(i, "AccountName")));
+            XElement named = farm.Soap("PWFDataServices.asmx", Ns, "LoadUserProfiles", "<SiteUrl>" + farm.Url + "</SiteUrl><Specs><SearchSpec><FieldName>Department</FieldName><FieldValue>IT</FieldValue><Operator>Equals</Operator></SearchSpec></Specs><FieldNames><string>AccountName</string></FieldNames>");
+            Assert.Equal(new[] { "CONTOSO\\bob" }, Items(named).Select(i => Value(i, "AccountName")));
             XElement one = farm.Soap("PWFDataServices.asmx", Ns, "LoadUserProfile", "<SiteUrl>" + farm.Url + "</SiteUrl><AccountName /><UserID>7</UserID>");
             Assert.Equal("Sales", Value(Items(one).Single(), "Department"));
         }
