@@ -286,7 +286,7 @@ namespace BELRELIO.PowerWebForms
                     using (SPWeb web = site.OpenWeb())
                     {
                         web.AllowUnsafeUpdates = true;
-                        SPGroup group = web.Groups[groupName];
+                        SPGroup group = web.SiteGroups[groupName];
                         List<User> users = new List<User>();
                         foreach (SPUser user in group.Users)
                         {
@@ -378,7 +378,7 @@ namespace BELRELIO.PowerWebForms
                             SPUser user = web.EnsureUser(username);
                             if (user != null)
                             {
-                                SPGroup group = web.Groups[groupName];
+                                SPGroup group = web.SiteGroups[groupName];
                                 if (group != null)
                                 {
                                     group.AddUser(user);
@@ -419,7 +419,7 @@ namespace BELRELIO.PowerWebForms
                             SPUser user = web.EnsureUser(username);
                             if (user != null)
                             {
-                                SPGroup group = web.Groups[groupName];
+                                SPGroup group = web.SiteGroups[groupName];
                                 if (group != null)
                                 {
                                     group.RemoveUser(user);
