@@ -442,7 +442,7 @@ namespace BELRELIO.PowerWebForms
                 if (value is decimal)
                     valueString = ((decimal)value).ToString(CI_US);
                 else if (value is double || value is float)
-                    valueString = ((double)value).ToString(CI_US);
+                    valueString = Convert.ToDouble(value).ToString(CI_US);
                 else if (value is DateTime)
                     valueString = ((DateTime)value).ToString("yyyy-MM-dd HH:mm:ss", CI_US);
                 else if (value is bool)
@@ -474,8 +474,10 @@ namespace BELRELIO.PowerWebForms
                     return "";
                                 
                 string valueString = "";
-                if (value is decimal || value is double || value is float)
-                    valueString = ((double)value).ToString(CI_US);
+                if (value is decimal)
+                    valueString = ((decimal)value).ToString(CI_US);
+                else if (value is double || value is float)
+                    valueString = Convert.ToDouble(value).ToString(CI_US);
                 else if (value is DateTime)
                 {
                     DateTime dt = (DateTime)value;
@@ -1241,28 +1243,28 @@ namespace BELRELIO.PowerWebForms
                     using (SPWeb web = site.OpenWeb())
                     {
                         list = Utils.GetList(web, listName);
+
+                        SPUser user = null;
+
+                        if (SPContext.Current != null && SPContext.Current.Web.CurrentUser != null)
+                        {
+                            user = SPContext.Current.Web.CurrentUser;
+                        }
+                        else
+                        {
+                            user = list.ParentWeb.CurrentUser; // note: we may have a permissions issue
+                        }
+                        if (user != null)
+                        {
+                            u = new User { ID = user.ID.ToString(), LoginName = user.LoginName, FullName = user.Name, Email = user.Email, IsSiteAdmin = user.IsSiteAdmin };
+
+                            foreach (SPGroup g in user.Groups)
+                            {
+                                Group group = new Group { ID = g.ID.ToString(), Name = g.Name };
+                                u.Groups.Add(group);
+                            }                    
+                        }
                     }
-                }
-
-                SPUser user = null;
-
-                if (SPContext.Current != null && SPContext.Current.Web.CurrentUser != null)
-                {
-                    user = SPContext.Current.Web.CurrentUser;
-                }
-                else
-                {
-                    user = list.ParentWeb.CurrentUser; // note: we may have a permissions issue
-                }
-                if (user != null)
-                {
-                    u = new User { ID = user.ID.ToString(), LoginName = user.LoginName, FullName = user.Name, Email = user.Email, IsSiteAdmin = user.IsSiteAdmin };
-
-                    foreach (SPGroup g in user.Groups)
-                    {
-                        Group group = new Group { ID = g.ID.ToString(), Name = g.Name };
-                        u.Groups.Add(group);
-                    }                    
                 }
             }
             catch(Exception ex)
