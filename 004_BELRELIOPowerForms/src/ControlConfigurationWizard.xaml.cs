@@ -140,6 +140,7 @@ namespace BELRELIO.PowerForms {
 			if (string.IsNullOrEmpty(c.Lookup_ListId))
 			{
 				chk_LookupIsStatic.IsChecked = true;
+				if (txt_StaticValues.IsEnabled) txt_StaticValues.Text = c.Lookup_StaticValuesDefinition ?? "";
 			}
 			else
 			{
@@ -236,7 +237,7 @@ namespace BELRELIO.PowerForms {
 
 			var ecv = FormControl.ExtraConfiguration;
 
-			if (!string.IsNullOrEmpty(ecv))
+			if (test != null && !string.IsNullOrEmpty(ecv))
 			{
 				var m = test.GetType().GetMethod("MigrateExtraConfiguration");
 				// Stored text that does not start with "<" is treated as an older format. It is
