@@ -970,7 +970,8 @@ namespace BELRELIO.PowerForms
 				fieldNames.AddRange(FormTemplate.GetFieldNames());
 				fieldNames.Sort();
 				cmb_LookupConstraintSourceFieldName.ItemsSource = fieldNames;
-				Utils.SetComboValue(cmb_LookupConstraintSourceFieldName, Control.Lookup_ConstraintSourceFieldName, true);
+				if (Control != null)
+					Utils.SetComboValue(cmb_LookupConstraintSourceFieldName, Control.Lookup_ConstraintSourceFieldName, true);
 				if (cmb_LookupConstraintSourceFieldName.SelectedItem == null)
 				{
 					cmb_LookupConstraintSourceFieldName.SelectedItem = "-";
@@ -991,7 +992,8 @@ namespace BELRELIO.PowerForms
 				// One name list is shared by the target, display and value combos. The criteria
 				// designer later reuses it through the display combo's ItemsSource.
 				cmb_LookupConstraintTargetFieldName.ItemsSource = targetFieldNames;
-				Utils.SetComboValue(cmb_LookupConstraintTargetFieldName, Control.Lookup_ConstraintTargetFieldName, true);
+				if (Control != null)
+					Utils.SetComboValue(cmb_LookupConstraintTargetFieldName, Control.Lookup_ConstraintTargetFieldName, true);
 
 				if (cmb_LookupConstraintTargetFieldName.SelectedItem == null)
 				{
@@ -1002,7 +1004,8 @@ namespace BELRELIO.PowerForms
 				// Display Fields
 				//
 				cmb_LookupDisplayFieldName.ItemsSource = targetFieldNames;
-				Utils.SetComboValue(cmb_LookupDisplayFieldName, Control.Lookup_DisplayFieldName, true);
+				if (Control != null)
+					Utils.SetComboValue(cmb_LookupDisplayFieldName, Control.Lookup_DisplayFieldName, true);
 				if (cmb_LookupDisplayFieldName.SelectedItem == null)
 				{
 					cmb_LookupDisplayFieldName.SelectedIndex = 0;
@@ -1012,7 +1015,8 @@ namespace BELRELIO.PowerForms
 				// Value Fields
 				//
 				cmb_LookupValueFieldName.ItemsSource = targetFieldNames;
-				Utils.SetComboValue(cmb_LookupValueFieldName, Control.Lookup_ValueFieldName, true);
+				if (Control != null)
+					Utils.SetComboValue(cmb_LookupValueFieldName, Control.Lookup_ValueFieldName, true);
 				if (cmb_LookupValueFieldName.SelectedItem == null)
 				{
 					cmb_LookupValueFieldName.SelectedIndex = 0;
