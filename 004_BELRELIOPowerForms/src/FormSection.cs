@@ -348,7 +348,8 @@ namespace BELRELIO.PowerForms
 
             // The section goes into the new tab's first tab section, so that tab needs at least
             // one.
-            ParentTabSection = tab.TabSections[0].ID;
+            if (tab != null)
+                ParentTabSection = tab.TabSections[0].ID;
         }
     }
 }
