@@ -114,6 +114,7 @@ namespace BELRELIO.PowerForms
         {
             // Clears the dependent combos before the asynchronous call, so stale views or sort
             // fields from the previous list are not shown while the new lists load.
+            SuspendUpdates = true;
             cmb_List.ItemsSource = null;
             cmb_View.ItemsSource = null;
             cmb_Sort.ItemsSource = null;
