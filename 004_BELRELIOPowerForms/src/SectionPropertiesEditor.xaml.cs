@@ -195,7 +195,7 @@ namespace BELRELIO.PowerForms
                 {
                     var oldtab = Section.ParentTab;
                     // The section is moved only when the chosen tab differs from its current one.
-                    if (oldtab.ID != newtab.ID)
+                    if (oldtab == null || oldtab.ID != newtab.ID)
                         Section.ChangeParent(newtab);
                 }
 
