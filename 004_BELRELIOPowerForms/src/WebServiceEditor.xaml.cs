@@ -335,6 +335,8 @@ namespace BELRELIO.PowerForms
                     // Reads the selection at the time the results arrive, which may differ from
                     // the query that was executed if the user changed selection meanwhile.
                     var query = GetSelectedQuery();
+                    if (query == null)
+                        return;
                     // Columns are generated automatically only when no attributes are configured;
                     // otherwise one text column per configured attribute is added.
                     grd_Test.AutoGenerateColumns = query.Attributes.Count() == 0;
