@@ -5,165 +5,165 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<DataServicesSoap>, DataServicesSoap {
         
-        private System.EventHandler<LoadUserProfileCompletedEventArgs> ct;
+        private System.EventHandler<LoadUserProfileCompletedEventArgs> loadUserProfileCompleted;
 
-        private System.EventHandler<CopyFileCompletedEventArgs> cu;
+        private System.EventHandler<CopyFileCompletedEventArgs> copyFileCompleted;
 
-        private System.EventHandler<CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs> cv;
+        private System.EventHandler<CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs> copyListItemWithAttachmentsToAnotherFarmSiteCompleted;
 
-        private System.EventHandler<DeleteAttachmentCompletedEventArgs> cw;
+        private System.EventHandler<DeleteAttachmentCompletedEventArgs> deleteAttachmentCompleted;
 
-        private System.EventHandler<CopyFileToAnotherFarmSiteCompletedEventArgs> cx;
+        private System.EventHandler<CopyFileToAnotherFarmSiteCompletedEventArgs> copyFileToAnotherFarmSiteCompleted;
 
-        private System.EventHandler<LoadFolderItemsCompletedEventArgs> cy;
+        private System.EventHandler<LoadFolderItemsCompletedEventArgs> loadFolderItemsCompleted;
 
-        private System.EventHandler<LoadCompletedEventArgs> cz;
+        private System.EventHandler<LoadCompletedEventArgs> loadCompleted;
 
-        private System.EventHandler<InsertRecordCompletedEventArgs> da;
+        private System.EventHandler<InsertRecordCompletedEventArgs> insertRecordCompleted;
 
-        private System.EventHandler<UpdateRecordCompletedEventArgs> db;
+        private System.EventHandler<UpdateRecordCompletedEventArgs> updateRecordCompleted;
 
-        private System.EventHandler<DeleteRecordsCompletedEventArgs> dc;
+        private System.EventHandler<DeleteRecordsCompletedEventArgs> deleteRecordsCompleted;
 
-        private System.EventHandler<DeleteRecordsInAnotherFarmCompletedEventArgs> dd;
+        private System.EventHandler<DeleteRecordsInAnotherFarmCompletedEventArgs> deleteRecordsInAnotherFarmCompleted;
 
-        private System.EventHandler<DeleteRecordCompletedEventArgs> de;
+        private System.EventHandler<DeleteRecordCompletedEventArgs> deleteRecordCompleted;
 
-        private System.EventHandler<UpdateBatchCompletedEventArgs> df;
+        private System.EventHandler<UpdateBatchCompletedEventArgs> updateBatchCompleted;
 
-        private System.EventHandler<UploadInDocumentLibraryCompletedEventArgs> dg;
+        private System.EventHandler<UploadInDocumentLibraryCompletedEventArgs> uploadInDocumentLibraryCompleted;
 
-        private System.EventHandler<GetTermsByTermSetCompletedEventArgs> dh;
+        private System.EventHandler<GetTermsByTermSetCompletedEventArgs> getTermsByTermSetCompleted;
 
-        private System.EventHandler<GetAllTermsCompletedEventArgs> di;
+        private System.EventHandler<GetAllTermsCompletedEventArgs> getAllTermsCompleted;
 
-        private System.EventHandler<GetBDCDataCompletedEventArgs> dj;
+        private System.EventHandler<GetBDCDataCompletedEventArgs> getBDCDataCompleted;
 
-        private System.EventHandler<GetWebServiceDataCompletedEventArgs> dk;
+        private System.EventHandler<GetWebServiceDataCompletedEventArgs> getWebServiceDataCompleted;
 
-        private System.EventHandler<GetWebServiceDataInJSONCompletedEventArgs> dl;
+        private System.EventHandler<GetWebServiceDataInJSONCompletedEventArgs> getWebServiceDataInJSONCompleted;
 
-        private System.EventHandler<StoreCredentialsCompletedEventArgs> dm;
+        private System.EventHandler<StoreCredentialsCompletedEventArgs> storeCredentialsCompleted;
 
-        private System.EventHandler<GetStoredCredentialsCompletedEventArgs> dn;
+        private System.EventHandler<GetStoredCredentialsCompletedEventArgs> getStoredCredentialsCompleted;
 
-        private System.EventHandler<GetFormDesignCompletedEventArgs> dp;
+        private System.EventHandler<GetFormDesignCompletedEventArgs> getFormDesignCompleted;
 
-        private System.EventHandler<GetFormDesignInXMlCompletedEventArgs> dq;
+        private System.EventHandler<GetFormDesignInXMlCompletedEventArgs> getFormDesignInXMlCompleted;
 
         public event System.EventHandler<LoadUserProfileCompletedEventArgs> LoadUserProfileCompleted {
-            add { ct += value; }
-            remove { ct -= value; }
+            add { loadUserProfileCompleted += value; }
+            remove { loadUserProfileCompleted -= value; }
         }
 
         public event System.EventHandler<CopyFileCompletedEventArgs> CopyFileCompleted {
-            add { cu += value; }
-            remove { cu -= value; }
+            add { copyFileCompleted += value; }
+            remove { copyFileCompleted -= value; }
         }
         
         public event System.EventHandler<CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs> CopyListItemWithAttachmentsToAnotherFarmSiteCompleted {
-            add { cv += value; }
-            remove { cv -= value; }
+            add { copyListItemWithAttachmentsToAnotherFarmSiteCompleted += value; }
+            remove { copyListItemWithAttachmentsToAnotherFarmSiteCompleted -= value; }
         }
         
         public event System.EventHandler<DeleteAttachmentCompletedEventArgs> DeleteAttachmentCompleted {
-            add { cw += value; }
-            remove { cw -= value; }
+            add { deleteAttachmentCompleted += value; }
+            remove { deleteAttachmentCompleted -= value; }
         }
         
         public event System.EventHandler<CopyFileToAnotherFarmSiteCompletedEventArgs> CopyFileToAnotherFarmSiteCompleted {
-            add { cx += value; }
-            remove { cx -= value; }
+            add { copyFileToAnotherFarmSiteCompleted += value; }
+            remove { copyFileToAnotherFarmSiteCompleted -= value; }
         }
         
         public event System.EventHandler<LoadFolderItemsCompletedEventArgs> LoadFolderItemsCompleted {
-            add { cy += value; }
-            remove { cy -= value; }
+            add { loadFolderItemsCompleted += value; }
+            remove { loadFolderItemsCompleted -= value; }
         }
         
         public event System.EventHandler<LoadCompletedEventArgs> LoadCompleted {
-            add { cz += value; }
-            remove { cz -= value; }
+            add { loadCompleted += value; }
+            remove { loadCompleted -= value; }
         }
         
         public event System.EventHandler<InsertRecordCompletedEventArgs> InsertRecordCompleted {
-            add { da += value; }
-            remove { da -= value; }
+            add { insertRecordCompleted += value; }
+            remove { insertRecordCompleted -= value; }
         }
         
         public event System.EventHandler<UpdateRecordCompletedEventArgs> UpdateRecordCompleted {
-            add { db += value; }
-            remove { db -= value; }
+            add { updateRecordCompleted += value; }
+            remove { updateRecordCompleted -= value; }
         }
         
         public event System.EventHandler<DeleteRecordsCompletedEventArgs> DeleteRecordsCompleted {
-            add { dc += value; }
-            remove { dc -= value; }
+            add { deleteRecordsCompleted += value; }
+            remove { deleteRecordsCompleted -= value; }
         }
         
         public event System.EventHandler<DeleteRecordsInAnotherFarmCompletedEventArgs> DeleteRecordsInAnotherFarmCompleted {
-            add { dd += value; }
-            remove { dd -= value; }
+            add { deleteRecordsInAnotherFarmCompleted += value; }
+            remove { deleteRecordsInAnotherFarmCompleted -= value; }
         }
         
         public event System.EventHandler<DeleteRecordCompletedEventArgs> DeleteRecordCompleted {
-            add { de += value; }
-            remove { de -= value; }
+            add { deleteRecordCompleted += value; }
+            remove { deleteRecordCompleted -= value; }
         }
         
         public event System.EventHandler<UpdateBatchCompletedEventArgs> UpdateBatchCompleted {
-            add { df += value; }
-            remove { df -= value; }
+            add { updateBatchCompleted += value; }
+            remove { updateBatchCompleted -= value; }
         }
         
         public event System.EventHandler<UploadInDocumentLibraryCompletedEventArgs> UploadInDocumentLibraryCompleted {
-            add { dg += value; }
-            remove { dg -= value; }
+            add { uploadInDocumentLibraryCompleted += value; }
+            remove { uploadInDocumentLibraryCompleted -= value; }
         }
         
         public event System.EventHandler<GetTermsByTermSetCompletedEventArgs> GetTermsByTermSetCompleted {
-            add { dh += value; }
-            remove { dh -= value; }
+            add { getTermsByTermSetCompleted += value; }
+            remove { getTermsByTermSetCompleted -= value; }
         }
         
         public event System.EventHandler<GetAllTermsCompletedEventArgs> GetAllTermsCompleted {
-            add { di += value; }
-            remove { di -= value; }
+            add { getAllTermsCompleted += value; }
+            remove { getAllTermsCompleted -= value; }
         }
         
         public event System.EventHandler<GetBDCDataCompletedEventArgs> GetBDCDataCompleted {
-            add { dj += value; }
-            remove { dj -= value; }
+            add { getBDCDataCompleted += value; }
+            remove { getBDCDataCompleted -= value; }
         }
         
         public event System.EventHandler<GetWebServiceDataCompletedEventArgs> GetWebServiceDataCompleted {
-            add { dk += value; }
-            remove { dk -= value; }
+            add { getWebServiceDataCompleted += value; }
+            remove { getWebServiceDataCompleted -= value; }
         }
         
         public event System.EventHandler<GetWebServiceDataInJSONCompletedEventArgs> GetWebServiceDataInJSONCompleted {
-            add { dl += value; }
-            remove { dl -= value; }
+            add { getWebServiceDataInJSONCompleted += value; }
+            remove { getWebServiceDataInJSONCompleted -= value; }
         }
         
         public event System.EventHandler<StoreCredentialsCompletedEventArgs> StoreCredentialsCompleted {
-            add { dm += value; }
-            remove { dm -= value; }
+            add { storeCredentialsCompleted += value; }
+            remove { storeCredentialsCompleted -= value; }
         }
         
         public event System.EventHandler<GetStoredCredentialsCompletedEventArgs> GetStoredCredentialsCompleted {
-            add { dn += value; }
-            remove { dn -= value; }
+            add { getStoredCredentialsCompleted += value; }
+            remove { getStoredCredentialsCompleted -= value; }
         }
         
         public event System.EventHandler<GetFormDesignCompletedEventArgs> GetFormDesignCompleted {
-            add { dp += value; }
-            remove { dp -= value; }
+            add { getFormDesignCompleted += value; }
+            remove { getFormDesignCompleted -= value; }
         }
 
         public event System.EventHandler<GetFormDesignInXMlCompletedEventArgs> GetFormDesignInXMlCompleted {
-            add { dq += value; }
-            remove { dq -= value; }
+            add { getFormDesignInXMlCompleted += value; }
+            remove { getFormDesignInXMlCompleted -= value; }
         }
     }
 }

@@ -201,9 +201,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnLoadUserProfileCompleted(object state) {
-            if ((this.ct != null)) {
+            if ((this.loadUserProfileCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.ct(this, new LoadUserProfileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.loadUserProfileCompleted(this, new LoadUserProfileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -259,9 +259,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnCopyFileCompleted(object state) {
-            if ((this.cu != null)) {
+            if ((this.copyFileCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.cu(this, new CopyFileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.copyFileCompleted(this, new CopyFileCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -323,9 +323,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnCopyListItemWithAttachmentsToAnotherFarmSiteCompleted(object state) {
-            if ((this.cv != null)) {
+            if ((this.copyListItemWithAttachmentsToAnotherFarmSiteCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.cv(this, new CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.copyListItemWithAttachmentsToAnotherFarmSiteCompleted(this, new CopyListItemWithAttachmentsToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -382,9 +382,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteAttachmentCompleted(object state) {
-            if ((this.cw != null)) {
+            if ((this.deleteAttachmentCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.cw(this, new DeleteAttachmentCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.deleteAttachmentCompleted(this, new DeleteAttachmentCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -442,9 +442,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnCopyFileToAnotherFarmSiteCompleted(object state) {
-            if ((this.cx != null)) {
+            if ((this.copyFileToAnotherFarmSiteCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.cx(this, new CopyFileToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.copyFileToAnotherFarmSiteCompleted(this, new CopyFileToAnotherFarmSiteCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         

@@ -4,9 +4,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
     public partial class DataServicesSoapClient : System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>, BELRELIO.PowerForms.Lib.WSData.DataServicesSoap {
         
         private void OnLoadFolderItemsCompleted(object state) {
-            if ((this.cy != null)) {
+            if ((this.loadFolderItemsCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.cy(this, new LoadFolderItemsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.loadFolderItemsCompleted(this, new LoadFolderItemsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -60,9 +60,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnLoadCompleted(object state) {
-            if ((this.cz != null)) {
+            if ((this.loadCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.cz(this, new LoadCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.loadCompleted(this, new LoadCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -117,9 +117,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnInsertRecordCompleted(object state) {
-            if ((this.da != null)) {
+            if ((this.insertRecordCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.da(this, new InsertRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.insertRecordCompleted(this, new InsertRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -169,9 +169,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnUpdateRecordCompleted(object state) {
-            if ((this.db != null)) {
+            if ((this.updateRecordCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.db(this, new UpdateRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.updateRecordCompleted(this, new UpdateRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -223,9 +223,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteRecordsCompleted(object state) {
-            if ((this.dc != null)) {
+            if ((this.deleteRecordsCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dc(this, new DeleteRecordsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.deleteRecordsCompleted(this, new DeleteRecordsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -283,9 +283,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteRecordsInAnotherFarmCompleted(object state) {
-            if ((this.dd != null)) {
+            if ((this.deleteRecordsInAnotherFarmCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dd(this, new DeleteRecordsInAnotherFarmCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.deleteRecordsInAnotherFarmCompleted(this, new DeleteRecordsInAnotherFarmCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -339,9 +339,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnDeleteRecordCompleted(object state) {
-            if ((this.de != null)) {
+            if ((this.deleteRecordCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.de(this, new DeleteRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.deleteRecordCompleted(this, new DeleteRecordCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -388,9 +388,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnUpdateBatchCompleted(object state) {
-            if ((this.df != null)) {
+            if ((this.updateBatchCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.df(this, new UpdateBatchCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.updateBatchCompleted(this, new UpdateBatchCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -460,9 +460,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnUploadInDocumentLibraryCompleted(object state) {
-            if ((this.dg != null)) {
+            if ((this.uploadInDocumentLibraryCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSData.DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dg(this, new UploadInDocumentLibraryCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.uploadInDocumentLibraryCompleted(this, new UploadInDocumentLibraryCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         

@@ -41,12 +41,12 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         /// no subscriber, the result, including any error, is discarded without notice.
         /// </summary>
         private void OnGetTermsByTermSetCompleted(object state) {
-            if ((this.dh != null)) {
+            if ((this.getTermsByTermSetCompleted != null)) {
                 // The state is the InvokeAsyncCompletedEventArgs that ClientBase builds for this
                 // operation. The cast holds as long as this method is wired up only as the
                 // completion callback in GetTermsByTermSetAsync.
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dh(this, new GetTermsByTermSetCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getTermsByTermSetCompleted(this, new GetTermsByTermSetCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -129,9 +129,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         private void OnGetAllTermsCompleted(object state) {
             // The event is read only at completion, so a handler attached after GetAllTermsAsync
             // was called but before the reply arrives still receives the result.
-            if ((this.di != null)) {
+            if ((this.getAllTermsCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.di(this, new GetAllTermsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getAllTermsCompleted(this, new GetAllTermsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -192,9 +192,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetBDCDataCompleted(object state) {
-            if ((this.dj != null)) {
+            if ((this.getBDCDataCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dj(this, new GetBDCDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getBDCDataCompleted(this, new GetBDCDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -248,9 +248,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetWebServiceDataCompleted(object state) {
-            if ((this.dk != null)) {
+            if ((this.getWebServiceDataCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dk(this, new GetWebServiceDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getWebServiceDataCompleted(this, new GetWebServiceDataCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -299,9 +299,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetWebServiceDataInJSONCompleted(object state) {
-            if ((this.dl != null)) {
+            if ((this.getWebServiceDataInJSONCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dl(this, new GetWebServiceDataInJSONCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getWebServiceDataInJSONCompleted(this, new GetWebServiceDataInJSONCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -358,9 +358,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnStoreCredentialsCompleted(object state) {
-            if ((this.dm != null)) {
+            if ((this.storeCredentialsCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dm(this, new StoreCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.storeCredentialsCompleted(this, new StoreCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -414,9 +414,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetStoredCredentialsCompleted(object state) {
-            if ((this.dn != null)) {
+            if ((this.getStoredCredentialsCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dn(this, new GetStoredCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getStoredCredentialsCompleted(this, new GetStoredCredentialsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -479,9 +479,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         /// changes, and it has to match the delegate type of GetFormDesignCompleted.
         /// </summary>
         private void OnGetFormDesignCompleted(object state) {
-            if ((this.dp != null)) {
+            if ((this.getFormDesignCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dp(this, new GetFormDesignCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getFormDesignCompleted(this, new GetFormDesignCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -549,9 +549,9 @@ namespace BELRELIO.PowerForms.Lib.WSData {
         }
         
         private void OnGetFormDesignInXMlCompleted(object state) {
-            if ((this.dq != null)) {
+            if ((this.getFormDesignInXMlCompleted != null)) {
                 System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<DataServicesSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.dq(this, new GetFormDesignInXMlCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getFormDesignInXMlCompleted(this, new GetFormDesignInXMlCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
