@@ -35,15 +35,15 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         
         private System.Threading.SendOrPostCallback onCloseCompletedDelegate;
 
-        private System.EventHandler<BELRELIO.PowerForms.Lib.WSListInfo.GetListInfoCompletedEventArgs> GetListInfoCompleted_e0;
+        private System.EventHandler<BELRELIO.PowerForms.Lib.WSListInfo.GetListInfoCompletedEventArgs> getListInfoCompleted;
 
-        private System.EventHandler<BELRELIO.PowerForms.Lib.WSListInfo.GetListInfoByContentTypeCompletedEventArgs> GetListInfoByContentTypeCompleted_e0;
+        private System.EventHandler<BELRELIO.PowerForms.Lib.WSListInfo.GetListInfoByContentTypeCompletedEventArgs> getListInfoByContentTypeCompleted;
 
-        private System.EventHandler<BELRELIO.PowerForms.Lib.WSListInfo.GetListsShortCompletedEventArgs> GetListsShortCompleted_e0;
+        private System.EventHandler<BELRELIO.PowerForms.Lib.WSListInfo.GetListsShortCompletedEventArgs> getListsShortCompleted;
 
-        private System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> OpenCompleted_e0;
+        private System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> openCompleted;
 
-        private System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> CloseCompleted_e0;
+        private System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> closeCompleted;
 
         public ListInfoSoapClient() {
         }
@@ -87,96 +87,96 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         
         public event System.EventHandler<GetListInfoCompletedEventArgs> GetListInfoCompleted {
             add {
-                System.EventHandler<GetListInfoCompletedEventArgs> inverted = this.GetListInfoCompleted_e0;
+                System.EventHandler<GetListInfoCompletedEventArgs> current = this.getListInfoCompleted;
                 System.EventHandler<GetListInfoCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.GetListInfoCompleted_e0, ((System.EventHandler<GetListInfoCompletedEventArgs>)(System.Delegate.Combine(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.getListInfoCompleted, ((System.EventHandler<GetListInfoCompletedEventArgs>)(System.Delegate.Combine(current, value))), comparand);
+                } while ((current != comparand));
             }
             remove {
-                System.EventHandler<GetListInfoCompletedEventArgs> inverted = this.GetListInfoCompleted_e0;
+                System.EventHandler<GetListInfoCompletedEventArgs> current = this.getListInfoCompleted;
                 System.EventHandler<GetListInfoCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.GetListInfoCompleted_e0, ((System.EventHandler<GetListInfoCompletedEventArgs>)(System.Delegate.Remove(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.getListInfoCompleted, ((System.EventHandler<GetListInfoCompletedEventArgs>)(System.Delegate.Remove(current, value))), comparand);
+                } while ((current != comparand));
             }
         }
         
         public event System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> GetListInfoByContentTypeCompleted {
             add {
-                System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> inverted = this.GetListInfoByContentTypeCompleted_e0;
+                System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> current = this.getListInfoByContentTypeCompleted;
                 System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.GetListInfoByContentTypeCompleted_e0, ((System.EventHandler<GetListInfoByContentTypeCompletedEventArgs>)(System.Delegate.Combine(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.getListInfoByContentTypeCompleted, ((System.EventHandler<GetListInfoByContentTypeCompletedEventArgs>)(System.Delegate.Combine(current, value))), comparand);
+                } while ((current != comparand));
             }
             remove {
-                System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> inverted = this.GetListInfoByContentTypeCompleted_e0;
+                System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> current = this.getListInfoByContentTypeCompleted;
                 System.EventHandler<GetListInfoByContentTypeCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.GetListInfoByContentTypeCompleted_e0, ((System.EventHandler<GetListInfoByContentTypeCompletedEventArgs>)(System.Delegate.Remove(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.getListInfoByContentTypeCompleted, ((System.EventHandler<GetListInfoByContentTypeCompletedEventArgs>)(System.Delegate.Remove(current, value))), comparand);
+                } while ((current != comparand));
             }
         }
         
         public event System.EventHandler<GetListsShortCompletedEventArgs> GetListsShortCompleted {
             add {
-                System.EventHandler<GetListsShortCompletedEventArgs> inverted = this.GetListsShortCompleted_e0;
+                System.EventHandler<GetListsShortCompletedEventArgs> current = this.getListsShortCompleted;
                 System.EventHandler<GetListsShortCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.GetListsShortCompleted_e0, ((System.EventHandler<GetListsShortCompletedEventArgs>)(System.Delegate.Combine(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.getListsShortCompleted, ((System.EventHandler<GetListsShortCompletedEventArgs>)(System.Delegate.Combine(current, value))), comparand);
+                } while ((current != comparand));
             }
             remove {
-                System.EventHandler<GetListsShortCompletedEventArgs> inverted = this.GetListsShortCompleted_e0;
+                System.EventHandler<GetListsShortCompletedEventArgs> current = this.getListsShortCompleted;
                 System.EventHandler<GetListsShortCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.GetListsShortCompleted_e0, ((System.EventHandler<GetListsShortCompletedEventArgs>)(System.Delegate.Remove(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.getListsShortCompleted, ((System.EventHandler<GetListsShortCompletedEventArgs>)(System.Delegate.Remove(current, value))), comparand);
+                } while ((current != comparand));
             }
         }
         
         public event System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> OpenCompleted {
             add {
-                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> inverted = this.OpenCompleted_e0;
+                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> current = this.openCompleted;
                 System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.OpenCompleted_e0, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Combine(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.openCompleted, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Combine(current, value))), comparand);
+                } while ((current != comparand));
             }
             remove {
-                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> inverted = this.OpenCompleted_e0;
+                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> current = this.openCompleted;
                 System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.OpenCompleted_e0, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Remove(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.openCompleted, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Remove(current, value))), comparand);
+                } while ((current != comparand));
             }
         }
         
         public event System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> CloseCompleted {
             add {
-                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> inverted = this.CloseCompleted_e0;
+                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> current = this.closeCompleted;
                 System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.CloseCompleted_e0, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Combine(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.closeCompleted, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Combine(current, value))), comparand);
+                } while ((current != comparand));
             }
             remove {
-                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> inverted = this.CloseCompleted_e0;
+                System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> current = this.closeCompleted;
                 System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs> comparand;
                 do {
-                    comparand = inverted;
-                inverted = System.Threading.Interlocked.CompareExchange(ref this.CloseCompleted_e0, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Remove(inverted, value))), comparand);
-                } while ((inverted != comparand));
+                    comparand = current;
+                current = System.Threading.Interlocked.CompareExchange(ref this.closeCompleted, ((System.EventHandler<System.ComponentModel.AsyncCompletedEventArgs>)(System.Delegate.Remove(current, value))), comparand);
+                } while ((current != comparand));
             }
         }
         
@@ -203,9 +203,9 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         }
         
         private void OnGetListInfoCompleted(object state) {
-            if ((this.GetListInfoCompleted_e0 != null)) {
+            if ((this.getListInfoCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetListInfoCompleted_e0(this, new GetListInfoCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getListInfoCompleted(this, new GetListInfoCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -254,9 +254,9 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         }
         
         private void OnGetListInfoByContentTypeCompleted(object state) {
-            if ((this.GetListInfoByContentTypeCompleted_e0 != null)) {
+            if ((this.getListInfoByContentTypeCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetListInfoByContentTypeCompleted_e0(this, new GetListInfoByContentTypeCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getListInfoByContentTypeCompleted(this, new GetListInfoByContentTypeCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -304,9 +304,9 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         }
         
         private void OnGetListsShortCompleted(object state) {
-            if ((this.GetListsShortCompleted_e0 != null)) {
+            if ((this.getListsShortCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.GetListsShortCompleted_e0(this, new GetListsShortCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
+                this.getListsShortCompleted(this, new GetListsShortCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -338,9 +338,9 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         }
         
         private void OnOpenCompleted(object state) {
-            if ((this.OpenCompleted_e0 != null)) {
+            if ((this.openCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.OpenCompleted_e0(this, new System.ComponentModel.AsyncCompletedEventArgs(e.Error, e.Cancelled, e.UserState));
+                this.openCompleted(this, new System.ComponentModel.AsyncCompletedEventArgs(e.Error, e.Cancelled, e.UserState));
             }
         }
         
@@ -371,9 +371,9 @@ namespace BELRELIO.PowerForms.Lib.WSListInfo {
         }
         
         private void OnCloseCompleted(object state) {
-            if ((this.CloseCompleted_e0 != null)) {
+            if ((this.closeCompleted != null)) {
                 System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs e = ((System.ServiceModel.ClientBase<BELRELIO.PowerForms.Lib.WSListInfo.ListInfoSoap>.InvokeAsyncCompletedEventArgs)(state));
-                this.CloseCompleted_e0(this, new System.ComponentModel.AsyncCompletedEventArgs(e.Error, e.Cancelled, e.UserState));
+                this.closeCompleted(this, new System.ComponentModel.AsyncCompletedEventArgs(e.Error, e.Cancelled, e.UserState));
             }
         }
         
