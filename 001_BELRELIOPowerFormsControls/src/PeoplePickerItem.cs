@@ -9,7 +9,7 @@ namespace BELRELIO.PowerForms.Controls
     /// <summary>
     /// A Picker Item implementation for people, which stores a UserOrGroup, with its name.
     /// It provides properties for implementation of 
-    /// INotifyChanged
+    /// INotifyPropertyChanged
     /// </summary>
     public class PeoplePickerItem : INotifyPropertyChanged
     {

@@ -11,7 +11,7 @@ namespace BELRELIO.PowerForms.Controls
     /// A generic Picker Item implementation, which allows to store a GenericListItem, with a name controlled by the 
     /// display member parameter.
     /// It exposes further fields, allows to specify custom resizing of the columns and provides properties for implementation of 
-    /// INotifyChanged
+    /// INotifyPropertyChanged
     /// </summary>
     public class PickerItem : INotifyPropertyChanged
     {

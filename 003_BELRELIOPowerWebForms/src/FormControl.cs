@@ -1183,7 +1183,7 @@ namespace BELRELIO.PowerWebForms
   private string _ValueChangeScript;
 
   /// <summary>
-  /// URL to do HtmloStyleProvider.HTTPPOST
+  /// URL to do an HTTP POST
   /// </summary>
   public string Value_PostUrl
   {
