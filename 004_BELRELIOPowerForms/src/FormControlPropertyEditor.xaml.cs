@@ -1768,14 +1768,14 @@ namespace BELRELIO.PowerForms
 			// The help menu opens 140 pixels to the left of the button, just below it. In
 			// right-to-left layout, it is anchored at the button edge and mirrored against the
 			// root width.
-			Point offset = Application.Current.MainWindow.PointFromScreen(bt_LookupHelp.PointToScreen(new Point(-140, (double)bt_LookupHelp.ActualHeight)));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_LookupHelp.PointToScreen(new Point(-140, bt_LookupHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = Application.Current.MainWindow.PointFromScreen(bt_LookupHelp.PointToScreen(new Point(0, (double)bt_LookupHelp.ActualHeight)));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_LookupHelp.PointToScreen(new Point(0, bt_LookupHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
+				offset = new Point(Application.Current.MainWindow.ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Lookup Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#LOOKUP", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1784,61 +1784,61 @@ namespace BELRELIO.PowerForms
 
 			// The menu is attached to the DialogWindow three levels up (Grid, Grid, DialogWindow).
 			// If the editor is hosted any other way, this gets null.
-			UIHelper.ShowLinkMenu((((FrameworkElement)Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
+			UIHelper.ShowLinkMenu(((Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
 		}
 
 		private void bt_LayoutHelp_Click(object sender, RoutedEventArgs e)
 		{
 			var popup = new DialogWindow();
 
-			Point offset = Application.Current.MainWindow.PointFromScreen(bt_LayoutHelp.PointToScreen(new Point(-140, (double)bt_LayoutHelp.ActualHeight)));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_LayoutHelp.PointToScreen(new Point(-140, bt_LayoutHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = Application.Current.MainWindow.PointFromScreen(bt_LayoutHelp.PointToScreen(new Point(0, (double)bt_LayoutHelp.ActualHeight)));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_LayoutHelp.PointToScreen(new Point(0, bt_LayoutHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
+				offset = new Point(Application.Current.MainWindow.ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Display Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-display-options", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 			items.Add(new LinkMenuItem() { Text = "Form Controls", Url = "http://help.example/pages/support-community/kb/power-forms-controls", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 
-			UIHelper.ShowLinkMenu((((FrameworkElement)Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
+			UIHelper.ShowLinkMenu(((Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
 		}
 
 		private void bt_GeneralHelp_Click(object sender, RoutedEventArgs e)
 		{
 			var popup = new DialogWindow();
 
-			Point offset = Application.Current.MainWindow.PointFromScreen(bt_GeneralHelp.PointToScreen(new Point(-140, (double)bt_GeneralHelp.ActualHeight)));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_GeneralHelp.PointToScreen(new Point(-140, bt_GeneralHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = Application.Current.MainWindow.PointFromScreen(bt_GeneralHelp.PointToScreen(new Point(0, (double)bt_GeneralHelp.ActualHeight)));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_GeneralHelp.PointToScreen(new Point(0, bt_GeneralHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
+				offset = new Point(Application.Current.MainWindow.ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "General Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#GENERAL", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 			items.Add(new LinkMenuItem() { Text = "Calculated Fields & Enabled/Visibility Formulas", Url = "http://help.example/pages/support-community/kb/power-forms-scripting-and-formulas/power-forms-define-calculated-fields", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 
-			UIHelper.ShowLinkMenu((((FrameworkElement)Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
+			UIHelper.ShowLinkMenu(((Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
 		}
 
 		private void bt_ValueHelp_Click(object sender, RoutedEventArgs e)
 		{
 			var popup = new DialogWindow();
 
-			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ValueHelp.PointToScreen(new Point(-140, (double)bt_ValueHelp.ActualHeight)));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ValueHelp.PointToScreen(new Point(-140, bt_ValueHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = Application.Current.MainWindow.PointFromScreen(bt_ValueHelp.PointToScreen(new Point(0, (double)bt_ValueHelp.ActualHeight)));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_ValueHelp.PointToScreen(new Point(0, bt_ValueHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
+				offset = new Point(Application.Current.MainWindow.ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Value Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#VALUE", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1848,41 +1848,41 @@ namespace BELRELIO.PowerForms
 			items.Add(new LinkMenuItem() { Text = "Calling Web Services", Url = "http://help.example/pages/support-community/kb/power-forms-web-services/power-forms-calling-external-web-services-and-displaying-data", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 			items.Add(new LinkMenuItem() { Text = "Getting external values using web posts", Url = "http://help.example/pages/support-community/kb/power-forms-web-services/power-forms-getting-external-values-using-web-posts", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 
-			UIHelper.ShowLinkMenu((((FrameworkElement)Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
+			UIHelper.ShowLinkMenu(((Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
 		}
 
 		private void bt_ExtraHelp_Click(object sender, RoutedEventArgs e)
 		{
 			var popup = new DialogWindow();
 
-			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ExtraHelp.PointToScreen(new Point(-140, (double)bt_ExtraHelp.ActualHeight)));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ExtraHelp.PointToScreen(new Point(-140, bt_ExtraHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = Application.Current.MainWindow.PointFromScreen(bt_ExtraHelp.PointToScreen(new Point(0, (double)bt_ExtraHelp.ActualHeight)));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_ExtraHelp.PointToScreen(new Point(0, bt_ExtraHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
+				offset = new Point(Application.Current.MainWindow.ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Extra Configuration Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#EXTRA", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 			items.Add(new LinkMenuItem() { Text = "Extra Properties Reference", Url = "http://help.example/pages/support-community/kb/power-forms-controls/power-forms-define-extra-control-parameters", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 
-			UIHelper.ShowLinkMenu((((FrameworkElement)Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
+			UIHelper.ShowLinkMenu(((Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
 		}
 
 		private void bt_ScriptHelp_Click(object sender, RoutedEventArgs e)
 		{
 			var popup = new DialogWindow();
 
-			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ScriptHelp.PointToScreen(new Point(-140, (double)bt_ScriptHelp.ActualHeight)));
+			Point offset = Application.Current.MainWindow.PointFromScreen(bt_ScriptHelp.PointToScreen(new Point(-140, bt_ScriptHelp.ActualHeight)));
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = Application.Current.MainWindow.PointFromScreen(bt_ScriptHelp.PointToScreen(new Point(0, (double)bt_ScriptHelp.ActualHeight)));
+				offset = Application.Current.MainWindow.PointFromScreen(bt_ScriptHelp.PointToScreen(new Point(0, bt_ScriptHelp.ActualHeight)));
 			}
 			if (FlowDirection == FlowDirection.RightToLeft)
 			{
-				offset = new Point(((FrameworkElement)Application.Current.MainWindow).ActualWidth - offset.X, offset.Y);
+				offset = new Point(Application.Current.MainWindow.ActualWidth - offset.X, offset.Y);
 			}
 			List<LinkMenuItem> items = new List<LinkMenuItem>();
 			items.Add(new LinkMenuItem() { Text = "Script Options", Url = "http://help.example/pages/support-community/kb/power-forms-controls/control-properties#SCRIPTS", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
@@ -1890,7 +1890,7 @@ namespace BELRELIO.PowerForms
 			items.Add(new LinkMenuItem() { Text = "Scripting Examples", Url = "http://help.example/pages/support-community/kb/power-forms-scripting-and-formulas/script-examples", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 			items.Add(new LinkMenuItem() { Text = "Scripting Help Index", Url = "http://help.example/pages/support-community/kb/power-forms-scripting-and-formulas", WindowOptions = "width=990, height=730, scrollbars=yes, resizable=yes" });
 
-			UIHelper.ShowLinkMenu((((FrameworkElement)Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
+			UIHelper.ShowLinkMenu(((Parent as Grid).Parent as Grid).Parent as DialogWindow, offset, items.ToArray(), false);
 		}  
 		
 		private void rd_Lookup_Checked(object sender, RoutedEventArgs e)

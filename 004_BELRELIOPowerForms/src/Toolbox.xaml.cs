@@ -312,8 +312,8 @@ namespace BELRELIO.PowerForms
             // (200,150) on the canvas and (10,8) inside the row, the control is placed at
             // (187,139).
             diff = new Point(diff.X + 3, diff.Y + 3);
-            dc.SetValue(Canvas.LeftProperty, (double)(mouse.X - diff.X));
-            dc.SetValue(Canvas.TopProperty, (double)(mouse.Y - diff.Y));
+            dc.SetValue(Canvas.LeftProperty, mouse.X - diff.X);
+            dc.SetValue(Canvas.TopProperty, mouse.Y - diff.Y);
             // The designer uses DragOffset to keep this same relation while the mouse moves. A
             // null DragSourceGrid marks the drag as coming from the toolbox rather than from a
             // grid on the form.
