@@ -2803,10 +2803,9 @@ namespace BELRELIO.PowerWebForms
         {
             try
             {
-                bool asXML = xml;
                 DateTime requestStart = DateTime.Now;
                 CustomizationLoader loader = new CustomizationLoader();
-                CustomizationResult res = loader.LoadSingle(confListUrl, confListName, url, listName, customizationId, id, contentType, parentListName, viewMode, asXML);
+                CustomizationResult res = loader.LoadSingle(confListUrl, confListName, url, listName, customizationId, id, contentType, parentListName, viewMode, xml);
                 if (res.Error != null)
                 {
                     return new FormTemplateResult()

@@ -174,9 +174,9 @@ namespace BELRELIO.PowerWebForms
                 this.LCID = RS.LocaleId;
                 this.Locale = ci.Name;
                 CalendarType = Utils.GetCalendarNameById(RS.CalendarType);
-                // The Hijri day adjustment is copied only for calendar type 6 and stays 0
+                // The Hijri day adjustment is copied only for the Hijri calendar and stays 0
                 // otherwise.
-                if (RS.CalendarType == 6) {
+                if (RS.CalendarType == (int)BELRELIO.PowerWebForms.CalendarType.Hijri) {
                     this.HijriAdjustment = RS.AdjustHijriDays;
                 }
             }

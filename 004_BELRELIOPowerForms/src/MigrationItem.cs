@@ -201,8 +201,7 @@ namespace BELRELIO.PowerForms
             // Counted before the call starts, so the count cannot dip below its start if
             // completion fires before LoadListInfo returns.
             parentForm.ServicesRunning += 1;
-            string listIdOrName = ListIdOrName;
-            loader.LoadListInfo(FormTemplate.GetUrl(Url), listIdOrName);
+            loader.LoadListInfo(FormTemplate.GetUrl(Url), ListIdOrName);
         }
         public void ResolveNewLists()
         {
@@ -250,8 +249,7 @@ namespace BELRELIO.PowerForms
             };
             parentForm.ServicesRunning += 1;
             // The target list is looked up by the source list's title, not by NewListName.
-            string viewIdOrName = ListName;
-            loader.LoadListInfo(FormTemplate.GetUrl(NewUrl), viewIdOrName);
+            loader.LoadListInfo(FormTemplate.GetUrl(NewUrl), ListName);
         }
     }
 }

@@ -66,8 +66,7 @@ namespace BELRELIO.PowerForms
 
         WebServiceCall GetSelectedQuery()
         {
-            var s = grd_Data.SelectedItem as WebServiceCall;
-            return s;
+            return grd_Data.SelectedItem as WebServiceCall;
         }
 
 
