@@ -14,6 +14,7 @@ namespace Microsoft.SharePoint.WebControls
     {
         private static readonly byte[] key = Guid.NewGuid().ToByteArray();
         private const int TimeoutSeconds = 1800;
+        private const string TimeFormat = "dd MMM yyyy HH:mm:ss' -0000'";
 
         protected override void Render(HtmlTextWriter writer)
         {
@@ -22,7 +23,7 @@ namespace Microsoft.SharePoint.WebControls
 
         private static string Digest(DateTime madeAt)
         {
-            string time = madeAt.ToString("dd MMM yyyy HH:mm:ss", CultureInfo.InvariantCulture) + " -0000";
+            string time = madeAt.ToString(TimeFormat, CultureInfo.InvariantCulture);
             using (var hash = new HMACSHA256(key))
                 return "0x" + BitConverter.ToString(hash.ComputeHash(Encoding.UTF8.GetBytes(UserOfRequest() + "|" + time))).Replace("-", "") + "," + time;
         }
@@ -39,7 +40,7 @@ namespace Microsoft.SharePoint.WebControls
             string value = HttpContext.Current == null ? null : HttpContext.Current.Request.Form["__REQUESTDIGEST"];
             int comma = value == null ? -1 : value.IndexOf(',');
             DateTime madeAt;
-            if (comma < 0 || !DateTime.TryParseExact(value.Substring(comma + 1).Replace(" -0000", ""), "dd MMM yyyy HH:mm:ss", CultureInfo.InvariantCulture,
+            if (comma < 0 || !DateTime.TryParseExact(value.Substring(comma + 1), TimeFormat, CultureInfo.InvariantCulture,
                     DateTimeStyles.AssumeUniversal | DateTimeStyles.AdjustToUniversal, out madeAt))
                 return false;
             return Digest(madeAt) == value && (DateTime.UtcNow - madeAt).TotalSeconds <= TimeoutSeconds;
