@@ -56,7 +56,7 @@ Public Class Utils
             DispFormURL = tmpList.ParentWeb.Url & "/Lists/" & tmpList.RootFolder.Name & "/DispForm.aspx"
         Else
             'document libraries have subfolder "Forms" where we keep default forms
-            If _FormType = SharepointFormType.NewForm Then Return """"
+            If _FormType = SharepointFormType.NewForm Then Return ""
 
             'otherwise
             NewFormURL = tmpList.ParentWeb.Url & "/" & tmpList.RootFolder.Name & "/Forms/NewForm.aspx"
