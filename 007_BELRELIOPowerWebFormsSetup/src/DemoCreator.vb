@@ -23,305 +23,308 @@ Public Class DemoCreator
     Public Sub CreateDemo(ByVal parentSiteUrl As String, ByVal newSiteTitle As String, ByVal newSiteUrl As String, ByVal folderPathToExtract As String)
         ' Set first because every Progress message is prefixed with it.
         SiteUrl = parentSiteUrl
-        Dim parentSite As New SPSite(parentSiteUrl)
-        parentSite.OpenWeb()
-        Dim newSiteFullUrl As String = parentSiteUrl & "/" & newSiteUrl
-        ExtractFolderPath = folderPathToExtract
+        Using parentSite As New SPSite(parentSiteUrl)
+            parentSite.OpenWeb().Dispose()
+            Dim newSiteFullUrl As String = parentSiteUrl & "/" & newSiteUrl
+            ExtractFolderPath = folderPathToExtract
 
-        Dim found As Boolean = False
-        ' AllWebs covers every web in the site collection, not only direct children. The match is
-        ' on the full URL, ignoring case.
-        For Each w As SPWeb In parentSite.AllWebs
-            If w.Url.ToLower(CI_IS) = newSiteFullUrl.ToLower(CI_IS) Then
-                found = True
-                RaiseEvent Progress(SiteUrl & " : Site " & newSiteFullUrl & "Found")
+            Dim found As Boolean = False
+            ' AllWebs covers every web in the site collection, not only direct children. The match is
+            ' on the full URL, ignoring case.
+            For Each w As SPWeb In parentSite.AllWebs
+                If w.Url.ToLower(CI_IS) = newSiteFullUrl.ToLower(CI_IS) Then
+                    found = True
+                    RaiseEvent Progress(SiteUrl & " : Site " & newSiteFullUrl & "Found")
+                End If
+                w.Dispose()
+            Next
+            If found Then
+                ' The check runs before anything is created, so a name clash leaves the site
+                ' collection untouched.
+                Throw New Exception("A Site with the same name already exists")
             End If
-        Next
-        If found Then
-            ' The check runs before anything is created, so a name clash leaves the site
-            ' collection untouched.
-            Throw New Exception("A Site with the same name already exists")
-        End If
 
 
-        '-- Web
-        Dim newWeb As SPWeb = Nothing
+            '-- Web
+            Dim newWeb As SPWeb = Nothing
 
-        If Not found Then
-            RaiseEvent Progress(SiteUrl & " : Adding site")
+            If Not found Then
+                RaiseEvent Progress(SiteUrl & " : Adding site")
 
-            ' 1033 is the en-US locale and STS#1 the blank site template. The two False values
-            ' keep inherited permissions and refuse to convert an existing folder.
-            parentSite.AllWebs.Add( _
-                                    newSiteUrl, _
-                                    newSiteTitle, _
-                                    "BELRELIO PowerForms HTML Demo Site", _
-                                    1033, _
-                                    "STS#1", _
-                                    False, _
-                                    False)
+                ' 1033 is the en-US locale and STS#1 the blank site template. The two False values
+                ' keep inherited permissions and refuse to convert an existing folder.
+                parentSite.AllWebs.Add( _
+                                        newSiteUrl, _
+                                        newSiteTitle, _
+                                        "BELRELIO PowerForms HTML Demo Site", _
+                                        1033, _
+                                        "STS#1", _
+                                        False, _
+                                        False).Dispose()
 
 
-            newWeb = parentSite.OpenWeb(newSiteUrl)
+                newWeb = parentSite.OpenWeb(newSiteUrl)
 
-            '-- Add to top link bar
+                '-- Add to top link bar
 
-            If Not newWeb.IsRootWeb AndAlso Not newWeb.ParentWeb.Navigation.UseShared Then
-                ' The node goes into the parent web's own top bar. A parent that uses shared
-                ' navigation has no bar of its own, so the step is skipped.
-                Dim topNav As Microsoft.SharePoint.Navigation.SPNavigationNodeCollection = newWeb.ParentWeb.Navigation.TopNavigationBar
-                '-- Add if not exist
-                Dim topNavNode As Microsoft.SharePoint.Navigation.SPNavigationNode = (From n As Microsoft.SharePoint.Navigation.SPNavigationNode In topNav Where n.Url.Equals(newWeb.ServerRelativeUrl)).FirstOrDefault
-                ' The node is matched by server-relative URL, so an existing link to this web is
-                ' not added twice.
-                If (topNavNode Is Nothing) Then
-                    RaiseEvent Progress(SiteUrl & " : Adding Subsite to Top Link Bar...")
+                If Not newWeb.IsRootWeb AndAlso Not newWeb.ParentWeb.Navigation.UseShared Then
+                    ' The node goes into the parent web's own top bar. A parent that uses shared
+                    ' navigation has no bar of its own, so the step is skipped.
+                    Dim topNav As Microsoft.SharePoint.Navigation.SPNavigationNodeCollection = newWeb.ParentWeb.Navigation.TopNavigationBar
+                    '-- Add if not exist
+                    Dim topNavNode As Microsoft.SharePoint.Navigation.SPNavigationNode = (From n As Microsoft.SharePoint.Navigation.SPNavigationNode In topNav Where n.Url.Equals(newWeb.ServerRelativeUrl)).FirstOrDefault
+                    ' The node is matched by server-relative URL, so an existing link to this web is
+                    ' not added twice.
+                    If (topNavNode Is Nothing) Then
+                        RaiseEvent Progress(SiteUrl & " : Adding Subsite to Top Link Bar...")
 
-                    topNavNode = New Microsoft.SharePoint.Navigation.SPNavigationNode(newWeb.Title, newWeb.ServerRelativeUrl)
-                    ' AddAsLast returns the node as attached to the collection, which replaces the
-                    ' detached instance.
-                    topNavNode = topNav.AddAsLast(topNavNode)
+                        topNavNode = New Microsoft.SharePoint.Navigation.SPNavigationNode(newWeb.Title, newWeb.ServerRelativeUrl)
+                        ' AddAsLast returns the node as attached to the collection, which replaces the
+                        ' detached instance.
+                        topNavNode = topNav.AddAsLast(topNavNode)
+                    End If
                 End If
             End If
-        End If
 
-        '-- Data
+            '-- Data
 
 
-        Dim ssData As New List(Of FieldValue)
+            Dim ssData As New List(Of FieldValue)
 
-        '--> Countries
-        Dim listCountries As SPList = AddList(newWeb, "Countries", "Countries List")
-        ' Lookup values elsewhere are item IDs, and a new list numbers its items from 1 in
-        ' insertion order, so France = 1, United Kingdom = 2 and so on up to USA = 9. Reordering
-        ' or inserting rows here shifts every Country value below.
-        AddItemArray(listCountries, "Title", "France")
-        AddItemArray(listCountries, "Title", "United Kingdom")
-        AddItemArray(listCountries, "Title", "Germany")
-        AddItemArray(listCountries, "Title", "Spain")
-        AddItemArray(listCountries, "Title", "Italy")
-        AddItemArray(listCountries, "Title", "Greece")
-        AddItemArray(listCountries, "Title", "Australia")
-        AddItemArray(listCountries, "Title", "Belgium")
-        AddItemArray(listCountries, "Title", "USA")
+            '--> Countries
+            Dim listCountries As SPList = AddList(newWeb, "Countries", "Countries List")
+            ' Lookup values elsewhere are item IDs, and a new list numbers its items from 1 in
+            ' insertion order, so France = 1, United Kingdom = 2 and so on up to USA = 9. Reordering
+            ' or inserting rows here shifts every Country value below.
+            AddItemArray(listCountries, "Title", "France")
+            AddItemArray(listCountries, "Title", "United Kingdom")
+            AddItemArray(listCountries, "Title", "Germany")
+            AddItemArray(listCountries, "Title", "Spain")
+            AddItemArray(listCountries, "Title", "Italy")
+            AddItemArray(listCountries, "Title", "Greece")
+            AddItemArray(listCountries, "Title", "Australia")
+            AddItemArray(listCountries, "Title", "Belgium")
+            AddItemArray(listCountries, "Title", "USA")
 
-        '--> Cities
-        Dim listCities As SPList = AddList(newWeb, "Cities", "Cities List")
-        AddLookupField(listCities, "Country", "Country", listCountries, "Title", True)
-        ' "Country", "1" points at France by ID, not by title. Belgium (8) has no cities.
-        AddItemArray(listCities, "Title", "Paris", "Country", "1")
-        AddItemArray(listCities, "Title", "Lyon", "Country", "1")
-        AddItemArray(listCities, "Title", "London", "Country", "2")
-        AddItemArray(listCities, "Title", "Liverpool", "Country", "2")
-        AddItemArray(listCities, "Title", "Bristol", "Country", "2")
-        AddItemArray(listCities, "Title", "Berlin", "Country", "3")
-        AddItemArray(listCities, "Title", "Munchen", "Country", "3")
-        AddItemArray(listCities, "Title", "Madrid", "Country", "4")
-        AddItemArray(listCities, "Title", "Valencia", "Country", "4")
-        AddItemArray(listCities, "Title", "Barcelona", "Country", "4")
-        AddItemArray(listCities, "Title", "Rome", "Country", "5")
-        AddItemArray(listCities, "Title", "Milano", "Country", "5")
-        AddItemArray(listCities, "Title", "Napoli", "Country", "5")
-        AddItemArray(listCities, "Title", "Athens", "Country", "6")
-        AddItemArray(listCities, "Title", "Thessaloniki", "Country", "6")
-        AddItemArray(listCities, "Title", "Sydney", "Country", "7")
-        AddItemArray(listCities, "Title", "New York", "Country", "9")
-        AddItemArray(listCities, "Title", "Washington", "Country", "9")
-        AddItemArray(listCities, "Title", "Miami", "Country", "9")
-        AddItemArray(listCities, "Title", "Los Angeles", "Country", "9")
-        AddItemArray(listCities, "Title", "Las Vegas", "Country", "9")
+            '--> Cities
+            Dim listCities As SPList = AddList(newWeb, "Cities", "Cities List")
+            AddLookupField(listCities, "Country", "Country", listCountries, "Title", True)
+            ' "Country", "1" points at France by ID, not by title. Belgium (8) has no cities.
+            AddItemArray(listCities, "Title", "Paris", "Country", "1")
+            AddItemArray(listCities, "Title", "Lyon", "Country", "1")
+            AddItemArray(listCities, "Title", "London", "Country", "2")
+            AddItemArray(listCities, "Title", "Liverpool", "Country", "2")
+            AddItemArray(listCities, "Title", "Bristol", "Country", "2")
+            AddItemArray(listCities, "Title", "Berlin", "Country", "3")
+            AddItemArray(listCities, "Title", "Munchen", "Country", "3")
+            AddItemArray(listCities, "Title", "Madrid", "Country", "4")
+            AddItemArray(listCities, "Title", "Valencia", "Country", "4")
+            AddItemArray(listCities, "Title", "Barcelona", "Country", "4")
+            AddItemArray(listCities, "Title", "Rome", "Country", "5")
+            AddItemArray(listCities, "Title", "Milano", "Country", "5")
+            AddItemArray(listCities, "Title", "Napoli", "Country", "5")
+            AddItemArray(listCities, "Title", "Athens", "Country", "6")
+            AddItemArray(listCities, "Title", "Thessaloniki", "Country", "6")
+            AddItemArray(listCities, "Title", "Sydney", "Country", "7")
+            AddItemArray(listCities, "Title", "New York", "Country", "9")
+            AddItemArray(listCities, "Title", "Washington", "Country", "9")
+            AddItemArray(listCities, "Title", "Miami", "Country", "9")
+            AddItemArray(listCities, "Title", "Los Angeles", "Country", "9")
+            AddItemArray(listCities, "Title", "Las Vegas", "Country", "9")
 
-        '--> Customers
-        Dim listCustomers As SPList = AddList(newWeb, "Customers", "Customers List")
-        AddChoiceField(listCustomers, "Industry", "Industry", False, _
-                        New String() {"Finance", "Public Sector", "Constructions", "Computer Software", "Computer Hardware"}, "")
-        AddLookupField(listCustomers, "Country", "Country", listCountries, "Title")
-        AddLookupField(listCustomers, "City", "City", listCities, "Title")
-        AddTextField(listCustomers, "Address", "Address", False, "")
-        AddTextField(listCustomers, "Phone", "Phone", False, "")
-        AddTextField(listCustomers, "FAX", "FAX", False, "")
-        AddTextField(listCustomers, "Email", "Email", False, "")
-        AddNumberField(listCustomers, "Balance", "Balance", False, 0)
-        AddNumberField(listCustomers, "Rate", "Rate", False, 0)
+            '--> Customers
+            Dim listCustomers As SPList = AddList(newWeb, "Customers", "Customers List")
+            AddChoiceField(listCustomers, "Industry", "Industry", False, _
+                            New String() {"Finance", "Public Sector", "Constructions", "Computer Software", "Computer Hardware"}, "")
+            AddLookupField(listCustomers, "Country", "Country", listCountries, "Title")
+            AddLookupField(listCustomers, "City", "City", listCities, "Title")
+            AddTextField(listCustomers, "Address", "Address", False, "")
+            AddTextField(listCustomers, "Phone", "Phone", False, "")
+            AddTextField(listCustomers, "FAX", "FAX", False, "")
+            AddTextField(listCustomers, "Email", "Email", False, "")
+            AddNumberField(listCustomers, "Balance", "Balance", False, 0)
+            AddNumberField(listCustomers, "Rate", "Rate", False, 0)
 
-        ' Country "6" is Greece and City "14" is Athens, both by insertion-order ID. Change the
-        ' city order and these rows point at other places.
-        AddItemArray(listCustomers, _
-            "Title", "BELRELIO Components", _
-            "Industry", "Computer Software", _
-            "Country", "6", _
-            "City", "14", _
-            "Address", "10 Example st. Athens", _
-            "Phone", "2100000100", _
-            "FAX", "2100000103", _
-            "Email", "info@demo-company.example", _
+            ' Country "6" is Greece and City "14" is Athens, both by insertion-order ID. Change the
+            ' city order and these rows point at other places.
+            AddItemArray(listCustomers, _
+                "Title", "BELRELIO Components", _
+                "Industry", "Computer Software", _
+                "Country", "6", _
+                "City", "14", _
+                "Address", "10 Example st. Athens", _
+                "Phone", "2100000100", _
+                "FAX", "2100000103", _
+                "Email", "info@demo-company.example", _
+                "Balance", 3400, _
+                "Rate", 7)
+
+            AddItemArray(listCustomers, _
+            "Title", "RCMPR S.A.", _
+            "Industry", "Finance", _
+            "Country", "9", _
+            "City", "18", _
+            "Address", "144 Ank st.", _
+            "Phone", "3403298323", _
+            "FAX", "1092837834", _
+            "Email", "test@rcmpr.example", _
+            "Balance", -4500, _
+            "Rate", 1)
+
+            AddItemArray(listCustomers, _
+            "Title", "WebMasters inc", _
+            "Industry", "Finance", _
+            "Country", "4", _
+            "City", "8", _
+            "Address", "22 Post ave.", _
+            "Phone", "9892348237", _
+            "FAX", "2330128743", _
+            "Email", "contact@webmasters.example", _
             "Balance", 3400, _
-            "Rate", 7)
+            "Rate", 3)
 
-        AddItemArray(listCustomers, _
-        "Title", "RCMPR S.A.", _
-        "Industry", "Finance", _
-        "Country", "9", _
-        "City", "18", _
-        "Address", "144 Ank st.", _
-        "Phone", "3403298323", _
-        "FAX", "1092837834", _
-        "Email", "test@rcmpr.example", _
-        "Balance", -4500, _
-        "Rate", 1)
+            '--> Contacts
+            Dim listContacts As SPList = AddList(newWeb, "Contacts", "Contacts List")
+            AddTextField(listContacts, "LastName", "Last Name", False, "")
+            AddTextField(listContacts, "FirstName", "First Name", False, "")
+            AddLookupField(listContacts, "Customer", "Customer", listCustomers, "Title", True)
+            AddTextField(listContacts, "Email", "Email", False, "")
+            AddTextField(listContacts, "Phone", "Phone", False, "")
 
-        AddItemArray(listCustomers, _
-        "Title", "WebMasters inc", _
-        "Industry", "Finance", _
-        "Country", "4", _
-        "City", "8", _
-        "Address", "22 Post ave.", _
-        "Phone", "9892348237", _
-        "FAX", "2330128743", _
-        "Email", "contact@webmasters.example", _
-        "Balance", 3400, _
-        "Rate", 3)
+            AddItemArray(listContacts, _
+                "Title", "Tom Parker", _
+                "LastName", "Parker", _
+                "FirstName", "Tom", _
+                "Customer", "1", _
+                "Email", "tom@cds.example", _
+                "Phone", "6726354322")
 
-        '--> Contacts
-        Dim listContacts As SPList = AddList(newWeb, "Contacts", "Contacts List")
-        AddTextField(listContacts, "LastName", "Last Name", False, "")
-        AddTextField(listContacts, "FirstName", "First Name", False, "")
-        AddLookupField(listContacts, "Customer", "Customer", listCustomers, "Title", True)
-        AddTextField(listContacts, "Email", "Email", False, "")
-        AddTextField(listContacts, "Phone", "Phone", False, "")
+            AddItemArray(listContacts, _
+                "Title", "Alex Colins", _
+                "LastName", "Colins", _
+                "FirstName", "Alex", _
+                "Customer", "1", _
+                "Email", "alex.colins@portco.example", _
+                "Phone", "9898273366")
 
-        AddItemArray(listContacts, _
-            "Title", "Tom Parker", _
-            "LastName", "Parker", _
-            "FirstName", "Tom", _
-            "Customer", "1", _
-            "Email", "tom@cds.example", _
-            "Phone", "6726354322")
+            AddItemArray(listContacts, _
+                "Title", "Daniel Garcia", _
+                "LastName", "Garcia", _
+                "FirstName", "Daniel", _
+                "Customer", "2", _
+                "Email", "dg@dginc.example", _
+                "Phone", "2112998877")
 
-        AddItemArray(listContacts, _
-            "Title", "Alex Colins", _
-            "LastName", "Colins", _
-            "FirstName", "Alex", _
-            "Customer", "1", _
-            "Email", "alex.colins@portco.example", _
-            "Phone", "9898273366")
-
-        AddItemArray(listContacts, _
-            "Title", "Daniel Garcia", _
-            "LastName", "Garcia", _
-            "FirstName", "Daniel", _
+            AddItemArray(listContacts, _
+            "Title", "Tim Brown", _
+            "LastName", "Brown", _
+            "FirstName", "Tim", _
             "Customer", "2", _
-            "Email", "dg@dginc.example", _
-            "Phone", "2112998877")
+            "Email", "TimBrown@brtm.example", _
+            "Phone", "1203938883")
 
-        AddItemArray(listContacts, _
-        "Title", "Tim Brown", _
-        "LastName", "Brown", _
-        "FirstName", "Tim", _
-        "Customer", "2", _
-        "Email", "TimBrown@brtm.example", _
-        "Phone", "1203938883")
+            AddItemArray(listContacts, _
+            "Title", "Josh Cooper", _
+            "LastName", "Cooper", _
+            "FirstName", "Josh", _
+            "Customer", "3", _
+            "Email", "cooper@cooper.example", _
+            "Phone", "3103330090")
 
-        AddItemArray(listContacts, _
-        "Title", "Josh Cooper", _
-        "LastName", "Cooper", _
-        "FirstName", "Josh", _
-        "Customer", "3", _
-        "Email", "cooper@cooper.example", _
-        "Phone", "3103330090")
+            '--> Product Categories
+            Dim listProductCategories As SPList = AddList(newWeb, "Product Categories", "Product Categories List")
+            ' This lookup targets its own list. It is created before any item exists, and the five
+            ' top-level categories are added first so IDs 1 to 5 exist before children name them as
+            ' Parent.
+            AddLookupField(listProductCategories, "Parent", "Parent", listProductCategories, "Title")
 
-        '--> Product Categories
-        Dim listProductCategories As SPList = AddList(newWeb, "Product Categories", "Product Categories List")
-        ' This lookup targets its own list. It is created before any item exists, and the five
-        ' top-level categories are added first so IDs 1 to 5 exist before children name them as
-        ' Parent.
-        AddLookupField(listProductCategories, "Parent", "Parent", listProductCategories, "Title")
+            AddItemArray(listProductCategories, "Title", "Electronics and Computers")
+            AddItemArray(listProductCategories, "Title", "Books and Magazines")
+            AddItemArray(listProductCategories, "Title", "Sports and Outdoors")
+            AddItemArray(listProductCategories, "Title", "Automotive and Industrial")
+            AddItemArray(listProductCategories, "Title", "Home and Tools")
 
-        AddItemArray(listProductCategories, "Title", "Electronics and Computers")
-        AddItemArray(listProductCategories, "Title", "Books and Magazines")
-        AddItemArray(listProductCategories, "Title", "Sports and Outdoors")
-        AddItemArray(listProductCategories, "Title", "Automotive and Industrial")
-        AddItemArray(listProductCategories, "Title", "Home and Tools")
+            ' Children continue the ID sequence: TV and Video = 6, Cell Phones = 7, Software = 8,
+            ' Computer Hardware = 9. The Products rows use these numbers as Category.
+            AddItemArray(listProductCategories, "Title", "TV and Video", "Parent", "1")
+            AddItemArray(listProductCategories, "Title", "Cell Phones", "Parent", "1")
+            AddItemArray(listProductCategories, "Title", "Software", "Parent", "1")
+            AddItemArray(listProductCategories, "Title", "Computer Hardware", "Parent", "1")
 
-        ' Children continue the ID sequence: TV and Video = 6, Cell Phones = 7, Software = 8,
-        ' Computer Hardware = 9. The Products rows use these numbers as Category.
-        AddItemArray(listProductCategories, "Title", "TV and Video", "Parent", "1")
-        AddItemArray(listProductCategories, "Title", "Cell Phones", "Parent", "1")
-        AddItemArray(listProductCategories, "Title", "Software", "Parent", "1")
-        AddItemArray(listProductCategories, "Title", "Computer Hardware", "Parent", "1")
+            AddItemArray(listProductCategories, "Title", "Books", "Parent", "2")
+            AddItemArray(listProductCategories, "Title", "Magazines", "Parent", "2")
 
-        AddItemArray(listProductCategories, "Title", "Books", "Parent", "2")
-        AddItemArray(listProductCategories, "Title", "Magazines", "Parent", "2")
+            AddItemArray(listProductCategories, "Title", "Bikes", "Parent", "3")
+            AddItemArray(listProductCategories, "Title", "Fitness", "Parent", "3")
 
-        AddItemArray(listProductCategories, "Title", "Bikes", "Parent", "3")
-        AddItemArray(listProductCategories, "Title", "Fitness", "Parent", "3")
+            AddItemArray(listProductCategories, "Title", "Car Electronics", "Parent", "4")
+            AddItemArray(listProductCategories, "Title", "Motorsycles", "Parent", "4")
 
-        AddItemArray(listProductCategories, "Title", "Car Electronics", "Parent", "4")
-        AddItemArray(listProductCategories, "Title", "Motorsycles", "Parent", "4")
+            AddItemArray(listProductCategories, "Title", "Furnitute", "Parent", "5")
+            AddItemArray(listProductCategories, "Title", "Hand Tools", "Parent", "5")
+            AddItemArray(listProductCategories, "Title", "Appliances", "Parent", "5")
 
-        AddItemArray(listProductCategories, "Title", "Furnitute", "Parent", "5")
-        AddItemArray(listProductCategories, "Title", "Hand Tools", "Parent", "5")
-        AddItemArray(listProductCategories, "Title", "Appliances", "Parent", "5")
+            '--> Product Attributes
+            Dim listProductAttributes As SPList = AddList(newWeb, "Product Attributes", "Product Attributes List")
 
-        '--> Product Attributes
-        Dim listProductAttributes As SPList = AddList(newWeb, "Product Attributes", "Product Attributes List")
+            AddItemArray(listProductAttributes, "Title", "Size")
+            AddItemArray(listProductAttributes, "Title", "Color")
+            AddItemArray(listProductAttributes, "Title", "Guarantee")
+            AddItemArray(listProductAttributes, "Title", "SerialNo")
+            AddItemArray(listProductAttributes, "Title", "Shipping Weight")
 
-        AddItemArray(listProductAttributes, "Title", "Size")
-        AddItemArray(listProductAttributes, "Title", "Color")
-        AddItemArray(listProductAttributes, "Title", "Guarantee")
-        AddItemArray(listProductAttributes, "Title", "SerialNo")
-        AddItemArray(listProductAttributes, "Title", "Shipping Weight")
-
-        '--> Products
-        Dim listProducts As SPList = AddList(newWeb, "Products", "Products List")
-        AddLookupField(listProducts, "Category", "Category", listProductCategories, "Title")
-        AddNumberField(listProducts, "Price", "Price", False, 0)
-        AddNumberField(listProducts, "CustomerReviews", "Customer Reviews", False, 0)
-        AddMultiLineTextField(listProducts, "Attributes", "Attributes", False, False, "", False)
+            '--> Products
+            Dim listProducts As SPList = AddList(newWeb, "Products", "Products List")
+            AddLookupField(listProducts, "Category", "Category", listProductCategories, "Title")
+            AddNumberField(listProducts, "Price", "Price", False, 0)
+            AddNumberField(listProducts, "CustomerReviews", "Customer Reviews", False, 0)
+            AddMultiLineTextField(listProducts, "Attributes", "Attributes", False, False, "", False)
 
 
-        ' Attributes holds an XML list of Record elements stored as plain text, since the field is
-        ' not rich text. Each Attribute name matches a title in Product Attributes, and a record
-        ' may carry an Inactive flag.
-        AddItemArray(listProducts, "Title", "LCD TV 37 inch", "Category", "6", "Price", 480, "CustomerReviews", 57, "Attributes", "<Values><Record><Field Name=""Attribute"">Color</Field><Field Name=""Value"">Red</Field></Record><Record><Field Name=""Attribute"">Size</Field><Field Name=""Inactive"">true</Field><Field Name=""Value"">13x23 inch</Field></Record><Record><Field Name=""Attribute"">Shipping Weight</Field><Field Name=""Value"">1.7 K</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "LCD TV 42 inch", "Category", "6", "Price", 590, "CustomerReviews", 85, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">GF3298-22</Field></Record><Record><Field Name=""Attribute"">Color</Field><Field Name=""Value"">Dark Blue</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "Projector XDF 234", "Category", "6", "Price", 870, "CustomerReviews", 36, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">9849283949208</Field></Record><Record><Field Name=""Attribute"">Guarantee</Field><Field Name=""Value"">2 years</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "HS Mobile Phone 4", "Category", "7", "Price", 430, "CustomerReviews", 26, "Attributes", "<Values><Record><Field Name=""Attribute"">Shipping Weight</Field><Field Name=""Value"">2.3K</Field></Record><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Inactive"">true</Field><Field Name=""Value"">PO-L-988473764</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "PH Tablet 9 inch", "Category", "9", "Price", 399, "CustomerReviews", 55, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">8800-76546</Field></Record><Record><Field Name=""Attribute"">Color</Field><Field Name=""Value"">Black</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "WFD Hard Disk 1TB", "Category", "9", "Price", 98, "CustomerReviews", 87, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">WDR78-1928033-3</Field></Record><Record><Field Name=""Attribute"">Size</Field><Field Name=""Inactive"">true</Field><Field Name=""Value"">12x9x2 cm</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "WFD Hard Disk 500GB", "Category", "9", "Price", 65, "CustomerReviews", 98, "Attributes", "<Values><Record><Field Name=""Attribute"">Guarantee</Field><Field Name=""Value"">36 months</Field></Record><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">MNB-9989-1123</Field></Record></Values>")
-        AddItemArray(listProducts, "Title", "TRS Printer and Scanner", "Category", "9", "Price", 386, "CustomerReviews", 43, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">0989-112039-223</Field></Record><Record><Field Name=""Attribute"">Guarantee</Field><Field Name=""Value"">1 year</Field></Record></Values>")
+            ' Attributes holds an XML list of Record elements stored as plain text, since the field is
+            ' not rich text. Each Attribute name matches a title in Product Attributes, and a record
+            ' may carry an Inactive flag.
+            AddItemArray(listProducts, "Title", "LCD TV 37 inch", "Category", "6", "Price", 480, "CustomerReviews", 57, "Attributes", "<Values><Record><Field Name=""Attribute"">Color</Field><Field Name=""Value"">Red</Field></Record><Record><Field Name=""Attribute"">Size</Field><Field Name=""Inactive"">true</Field><Field Name=""Value"">13x23 inch</Field></Record><Record><Field Name=""Attribute"">Shipping Weight</Field><Field Name=""Value"">1.7 K</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "LCD TV 42 inch", "Category", "6", "Price", 590, "CustomerReviews", 85, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">GF3298-22</Field></Record><Record><Field Name=""Attribute"">Color</Field><Field Name=""Value"">Dark Blue</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "Projector XDF 234", "Category", "6", "Price", 870, "CustomerReviews", 36, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">9849283949208</Field></Record><Record><Field Name=""Attribute"">Guarantee</Field><Field Name=""Value"">2 years</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "HS Mobile Phone 4", "Category", "7", "Price", 430, "CustomerReviews", 26, "Attributes", "<Values><Record><Field Name=""Attribute"">Shipping Weight</Field><Field Name=""Value"">2.3K</Field></Record><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Inactive"">true</Field><Field Name=""Value"">PO-L-988473764</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "PH Tablet 9 inch", "Category", "9", "Price", 399, "CustomerReviews", 55, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">8800-76546</Field></Record><Record><Field Name=""Attribute"">Color</Field><Field Name=""Value"">Black</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "WFD Hard Disk 1TB", "Category", "9", "Price", 98, "CustomerReviews", 87, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">WDR78-1928033-3</Field></Record><Record><Field Name=""Attribute"">Size</Field><Field Name=""Inactive"">true</Field><Field Name=""Value"">12x9x2 cm</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "WFD Hard Disk 500GB", "Category", "9", "Price", 65, "CustomerReviews", 98, "Attributes", "<Values><Record><Field Name=""Attribute"">Guarantee</Field><Field Name=""Value"">36 months</Field></Record><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">MNB-9989-1123</Field></Record></Values>")
+            AddItemArray(listProducts, "Title", "TRS Printer and Scanner", "Category", "9", "Price", 386, "CustomerReviews", 43, "Attributes", "<Values><Record><Field Name=""Attribute"">SerialNo</Field><Field Name=""Value"">0989-112039-223</Field></Record><Record><Field Name=""Attribute"">Guarantee</Field><Field Name=""Value"">1 year</Field></Record></Values>")
 
-        '--> Orders
-        Dim listOrders As SPList = AddList(newWeb, "Orders", "Orders List")
-        AddLookupField(listOrders, "Customer", "Customer", listCustomers, "Title", True)
-        AddLookupField(listOrders, "Product", "Product", listProducts, "Title", True)
-        ' Nothing is passed, so there is no default date. Every order row must therefore set
-        ' OrderDate, because the field is required.
-        AddDateField(listOrders, "OrderDate", "Order Date", True, Nothing)
-        AddNumberField(listOrders, "Quantity", "Quantity", True, 1)
-        AddNumberField(listOrders, "Price", "Price", True, 0)
-        AddNumberField(listOrders, "Amount", "Amount", True, 0)
+            '--> Orders
+            Dim listOrders As SPList = AddList(newWeb, "Orders", "Orders List")
+            AddLookupField(listOrders, "Customer", "Customer", listCustomers, "Title", True)
+            AddLookupField(listOrders, "Product", "Product", listProducts, "Title", True)
+            ' Nothing is passed, so there is no default date. Every order row must therefore set
+            ' OrderDate, because the field is required.
+            AddDateField(listOrders, "OrderDate", "Order Date", True, Nothing)
+            AddNumberField(listOrders, "Quantity", "Quantity", True, 1)
+            AddNumberField(listOrders, "Price", "Price", True, 0)
+            AddNumberField(listOrders, "Amount", "Amount", True, 0)
 
 
-        ' Customer and Product are item IDs in insertion order (customer 1 = BELRELIO Components,
-        ' product 1 = LCD TV 37 inch). Price is stored per order, apart from the product's own
-        ' Price. Amount is stored as passed and nothing here computes it; in this row it equals 2
-        ' × 380 = 760.
-        AddItemArray(listOrders, "Title", "BELRELIO Components : LCD TV 37 inch (2)", "Customer", 1, "Product", 1, "OrderDate", DateTime.Today, "Quantity", 2, "Price", 380, "Amount", 760)
-        AddItemArray(listOrders, "Title", "BELRELIO Components : Projector XDF 234 (3)", "Customer", 1, "Product", 3, "OrderDate", DateTime.Today.AddDays(-2), "Quantity", 3, "Price", 430, "Amount", 1290)
-        AddItemArray(listOrders, "Title", "RCMPR S.A. : Projector XDF 234 (3)", "Customer", 2, "Product", 3, "OrderDate", DateTime.Today.AddDays(-8), "Quantity", 3, "Price", 430, "Amount", 1290)
-        AddItemArray(listOrders, "Title", "WebMasters inc : HS Mobile Phone 4 (3)", "Customer", 3, "Product", 4, "OrderDate", DateTime.Today.AddDays(-12), "Quantity", 3, "Price", 415, "Amount", 1120)
-        AddItemArray(listOrders, "Title", "WebMasters incs : Projector XDF 234 (3)", "Customer", 3, "Product", 3, "OrderDate", DateTime.Today.AddDays(-2), "Quantity", 3, "Price", 430, "Amount", 1290)
-        AddItemArray(listOrders, "Title", "RCMPR S.A. : HS Mobile Phone 4 (10)", "Customer", 2, "Product", 4, "OrderDate", DateTime.Today.AddDays(-20), "Quantity", 10, "Price", 350, "Amount", 3500)
-        AddItemArray(listOrders, "Title", "RCMPR S.A. : WFD Hard Disk 1TB (2)", "Customer", 2, "Product", 8, "OrderDate", DateTime.Today.AddDays(-15), "Quantity", 2, "Price", 90, "Amount", 180)
+            ' Customer and Product are item IDs in insertion order (customer 1 = BELRELIO Components,
+            ' product 1 = LCD TV 37 inch). Price is stored per order, apart from the product's own
+            ' Price. Amount is stored as passed and nothing here computes it; in this row it equals 2
+            ' × 380 = 760.
+            AddItemArray(listOrders, "Title", "BELRELIO Components : LCD TV 37 inch (2)", "Customer", 1, "Product", 1, "OrderDate", DateTime.Today, "Quantity", 2, "Price", 380, "Amount", 760)
+            AddItemArray(listOrders, "Title", "BELRELIO Components : Projector XDF 234 (3)", "Customer", 1, "Product", 3, "OrderDate", DateTime.Today.AddDays(-2), "Quantity", 3, "Price", 430, "Amount", 1290)
+            AddItemArray(listOrders, "Title", "RCMPR S.A. : Projector XDF 234 (3)", "Customer", 2, "Product", 3, "OrderDate", DateTime.Today.AddDays(-8), "Quantity", 3, "Price", 430, "Amount", 1290)
+            AddItemArray(listOrders, "Title", "WebMasters inc : HS Mobile Phone 4 (3)", "Customer", 3, "Product", 4, "OrderDate", DateTime.Today.AddDays(-12), "Quantity", 3, "Price", 415, "Amount", 1120)
+            AddItemArray(listOrders, "Title", "WebMasters incs : Projector XDF 234 (3)", "Customer", 3, "Product", 3, "OrderDate", DateTime.Today.AddDays(-2), "Quantity", 3, "Price", 430, "Amount", 1290)
+            AddItemArray(listOrders, "Title", "RCMPR S.A. : HS Mobile Phone 4 (10)", "Customer", 2, "Product", 4, "OrderDate", DateTime.Today.AddDays(-20), "Quantity", 10, "Price", 350, "Amount", 3500)
+            AddItemArray(listOrders, "Title", "RCMPR S.A. : WFD Hard Disk 1TB (2)", "Customer", 2, "Product", 6, "OrderDate", DateTime.Today.AddDays(-15), "Quantity", 2, "Price", 90, "Amount", 180)
 
-        ' Register opens its own site and web objects and finds the lists by title, so it must run
-        ' after all lists exist.
-        Register(parentSiteUrl, newSiteUrl)
+            ' Register opens its own site and web objects and finds the lists by title, so it must run
+            ' after all lists exist.
+            Register(parentSiteUrl, newSiteUrl)
 
-        ' Customizations are loaded last, after the lists and form registration are in place.
-        AddCustomizations(newWeb)
+            ' Customizations are loaded last, after the lists and form registration are in place.
+            AddCustomizations(newWeb)
+            newWeb.Dispose()
+        End Using
 
     End Sub
 

@@ -158,12 +158,13 @@ Public Class DemoTests
     Next
 
     Dim orders = Post("Load", "<ListUrl>" & web & "</ListUrl><ListIdOrName>Orders</ListIdOrName><Specs><SearchSpec><FieldName>Customer=Customers.ID:ID</FieldName><FieldValue>2</FieldValue>" &
-                      "<Operator>Equals</Operator><Type>Counter</Type><Clause>AND</Clause></SearchSpec></Specs><FieldNames><string>Title</string><string>Customer</string><string>Customers$Email</string></FieldNames>" &
+                      "<Operator>Equals</Operator><Type>Counter</Type><Clause>AND</Clause></SearchSpec></Specs><FieldNames><string>Title</string><string>Customer</string><string>Customers$Email</string><string>Product</string></FieldNames>" &
                       "<viewIdOrName></viewIdOrName><sortField>Title</sortField><sortAscending>true</sortAscending><rowLimit>0</rowLimit>")
     Dim value = Function(item As XElement, name As String) item.Descendants(XName.Get("ListItemValue", Ns)).First(Function(v) v.Attribute("Name").Value = name).Value
     Dim items = orders.Descendants(XName.Get("ListItem", Ns)).ToList()
     Assert.Equal({"RCMPR S.A. : HS Mobile Phone 4 (10)", "RCMPR S.A. : Projector XDF 234 (3)", "RCMPR S.A. : WFD Hard Disk 1TB (2)"}, items.Select(Function(i) value(i, "Title")))
     Assert.All(items, Sub(i) Assert.Equal({"2;#RCMPR S.A.", "test@rcmpr.example"}, {value(i, "Customer"), value(i, "Customers$Email")}))
+    Assert.Equal({"4;#HS Mobile Phone 4", "3;#Projector XDF 234", "6;#WFD Hard Disk 1TB"}, items.Select(Function(i) value(i, "Product")))
 
     Dim page As String = [Get](WebRequest.Create(web & "/Lists/Orders/EditForm.aspx?ID=1"))
     Assert.Contains("name=""_pf_ListName"" value=""Orders""", page)
