@@ -80,7 +80,7 @@ Public Class CustomAction_RegisterDisplayForm
                         _setNavigateUrl = _web.Url & "/_layouts/BELRELIO/PowerWebForms/RegisterPowerWebFormsPage.aspx?action=RestoreDisplay&listId=" & _list.ID.ToString & "&Source=" & Me.Context.Server.UrlEncode(Me.Context.Request.Url.ToString) & "&IsHTML=True&ContentTypeName=" & Me.Context.Server.UrlDecode(formUrlToContentTypes(ctFormURL)(0).Id.ToString)
 
                         With _RegAction
-                            .Text = "Content Type(s): [" & Utils.ContactContentTypeNames(formUrlToContentTypes(ctFormURL)) & "]. Restore SP Form for Display Item"
+                            .Text = "Content Type(s): [" & Utils.ConcatContentTypeNames(formUrlToContentTypes(ctFormURL)) & "]. Restore SP Form for Display Item"
 
                             .Title = .Text
                             .Description = "Remove PowerForms HTML component from DispForm.aspx and restore the previous web parts for these content types."
@@ -97,7 +97,7 @@ Public Class CustomAction_RegisterDisplayForm
 
                         With _RegAction
 
-                            .Text = "Content Type(s): [" & Utils.ContactContentTypeNames(formUrlToContentTypes(ctFormURL)) & "]. Register Power Forms HTML for Display Item"
+                            .Text = "Content Type(s): [" & Utils.ConcatContentTypeNames(formUrlToContentTypes(ctFormURL)) & "]. Register Power Forms HTML for Display Item"
 
                             .Title = .Text
                             .Description = "Replace the existing DispForm.aspx with an HTML Power Form for these content types"
@@ -109,7 +109,7 @@ Public Class CustomAction_RegisterDisplayForm
 
                 Catch ex As Exception
                     With _RegAction
-                        .Text = "Content Type(s): [" & Utils.ContactContentTypeNames(formUrlToContentTypes(ctFormURL)) & "]. "
+                        .Text = "Content Type(s): [" & Utils.ConcatContentTypeNames(formUrlToContentTypes(ctFormURL)) & "]. "
                         .Title = .Text
                         .Description = "Error reading url " & ctFormURL & ": " & ex.Message
 

@@ -111,7 +111,7 @@ Public Class Utils
     ''' <summary>
     ''' Joins names with ", ", for example "Item, Task". An empty list gives "".
     ''' </summary>
-    Public Shared Function ContactContentTypeNames(ByVal list As List(Of SPContentType)) As String
+    Public Shared Function ConcatContentTypeNames(ByVal list As List(Of SPContentType)) As String
 
         Dim toreturn As String = ""
 

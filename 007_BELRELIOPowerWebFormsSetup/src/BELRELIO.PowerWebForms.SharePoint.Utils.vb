@@ -365,7 +365,7 @@ ByVal IsHidden As Boolean) As String
   ''' <param name="list">list of content type to list</param>
   ''' <returns>value of the list</returns>
   ''' <remarks></remarks>
-  Public Function ContactContentTypeNames(ByVal list As List(Of SPContentType)) As String
+  Public Function ConcatContentTypeNames(ByVal list As List(Of SPContentType)) As String
     Dim RES As String = ""
     ' An empty list gives "". Names are joined with ", ".
     For I = 0 To list.Count - 1
