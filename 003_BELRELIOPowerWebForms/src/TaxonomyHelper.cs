@@ -239,9 +239,7 @@ namespace BELRELIO.PowerWebForms
                         li.SetValue("ParentName", t.Name);
                         li.SetValue("TermSetID", t.TermSet.Id.ToString());
                         li.SetValue("TermSetName", t.TermSet.Name);
-                        // This key is spelled differently from the one the top-level items use, so
-                        // consumers reading the flag must check both.
-                        li.SetValue("TermAvailablaForTagging", s.IsAvailableForTagging ? "1" : "0");
+                        li.SetValue("TermAvailableForTagging", s.IsAvailableForTagging ? "1" : "0");
                         items.Add(li);
                     }
                     items.AddRange(GetSubTerms(s, OnlyAvailableForTagging));

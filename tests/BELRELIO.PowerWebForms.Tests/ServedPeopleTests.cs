@@ -98,6 +98,7 @@ namespace BELRELIO.PowerWebForms.Tests
         {
             XElement set = farm.Soap("PWFDataServices.asmx", Ns, "GetTermsByTermSet", "<siteUrl>" + farm.Url + "</siteUrl><termStoreName>Managed Metadata Service</termStoreName><termSetIdOrName>Regions</termSetIdOrName><anchorId /><termString /><maxTerms>0</maxTerms><exactMatch>false</exactMatch><onlyTermsAvailableForTagging>false</onlyTermsAvailableForTagging>");
             Assert.Equal(new[] { "Europe", "Europe;Greece" }, Items(set).Select(i => Value(i, "Path")));
+            Assert.Equal(new[] { "1", "1" }, Items(set).Select(i => Value(i, "TermAvailableForTagging")));
 
             XElement created = farm.Soap("PWFDataServices.asmx", Ns, "CreateTerm", "<siteUrl>" + farm.Url + "</siteUrl><termStoreName>Managed Metadata Service</termStoreName><termSetIdOrName>" + PeopleFarm.TermSetId + "</termSetIdOrName><termName>Asia</termName><IsAvailableForTagging>true</IsAvailableForTagging>");
             Assert.Equal(new[] { "true" }, Texts(created, "Success", Ns));
