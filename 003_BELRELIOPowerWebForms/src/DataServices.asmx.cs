@@ -230,10 +230,14 @@ namespace BELRELIO.PowerWebForms
             try
             {
                 DateTime requestStart = DateTime.Now;
-                var valueVersions = Utils.GetFieldValueVersions(Utils.GetListItem(ListUrl, ListIdOrName, System.Convert.ToInt32(ID)), fieldName, count, dateDescending);
-                TimeSpan elapsed = DateTime.Now - requestStart;
-                Utils.Debug("TIME_SPAN for GetFieldValueHistory " + elapsed.ToString());
-                return valueVersions.ToArray();
+                SPListItem item = Utils.GetListItem(ListUrl, ListIdOrName, System.Convert.ToInt32(ID));
+                using (item.Web.Site)
+                {
+                    var valueVersions = Utils.GetFieldValueVersions(item, fieldName, count, dateDescending);
+                    TimeSpan elapsed = DateTime.Now - requestStart;
+                    Utils.Debug("TIME_SPAN for GetFieldValueHistory " + elapsed.ToString());
+                    return valueVersions.ToArray();
+                }
             }
             catch (Exception getErr)
             {
@@ -254,11 +258,15 @@ namespace BELRELIO.PowerWebForms
             try
             {
                 DateTime requestStart = DateTime.Now;
-                var versions = Utils.GetRecordVersions(Utils.GetListItem(ListUrl, ListIdOrName, System.Convert.ToInt32(ID)), fieldNames, count, dateDescending);
-                res.ListItems = versions.ToArray();
-                TimeSpan elapsed = DateTime.Now - requestStart;
-                Utils.Debug("TIME_SPAN for LoadRecordHistory " + elapsed.ToString());
-                return res;
+                SPListItem item = Utils.GetListItem(ListUrl, ListIdOrName, System.Convert.ToInt32(ID));
+                using (item.Web.Site)
+                {
+                    var versions = Utils.GetRecordVersions(item, fieldNames, count, dateDescending);
+                    res.ListItems = versions.ToArray();
+                    TimeSpan elapsed = DateTime.Now - requestStart;
+                    Utils.Debug("TIME_SPAN for LoadRecordHistory " + elapsed.ToString());
+                    return res;
+                }
             }
             catch (Exception loadErr)
             {

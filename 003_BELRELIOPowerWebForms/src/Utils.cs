@@ -159,14 +159,20 @@ namespace BELRELIO.PowerWebForms
             return list.GetItemById(id);
         }
 
+        /// <summary>
+        /// The item's site and web stay open for as long as the item is used: the caller disposes item.Web.Site.
+        /// </summary>
         public static SPListItem GetListItem(string listUrl, string listDisplayName, int id)
         {
-            using (SPSite site = new SPSite(listUrl))
+            SPSite site = new SPSite(listUrl);
+            try
             {
-                using (SPWeb web = site.OpenWeb())
-                {
-                    return GetList(web, listDisplayName).GetItemById(id);
-                }
+                return GetList(site.OpenWeb(), listDisplayName).GetItemById(id);
+            }
+            catch
+            {
+                site.Dispose();
+                throw;
             }
         }
 
@@ -187,14 +193,23 @@ namespace BELRELIO.PowerWebForms
                 return null;
         }
 
+        /// <summary>
+        /// The item's site and web stay open for as long as the item is used: the caller disposes item.Web.Site.
+        /// </summary>
         public static SPListItem GetExternalListItem(string listUrl, string listDisplayName, string id)
         {
-            using (SPSite site = new SPSite(listUrl))
+            SPSite site = new SPSite(listUrl);
+            try
             {
-                using (SPWeb web = site.OpenWeb())
-                {
-                    return GetExternalListItem(GetList(web, listDisplayName), id);
-                }
+                SPListItem item = GetExternalListItem(GetList(site.OpenWeb(), listDisplayName), id);
+                if (item == null)
+                    site.Dispose();
+                return item;
+            }
+            catch
+            {
+                site.Dispose();
+                throw;
             }
         }
 

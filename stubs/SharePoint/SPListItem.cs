@@ -272,7 +272,15 @@ namespace Microsoft.SharePoint
             set { this[Fields[fieldId].InternalName] = value; }
         }
 
-        public SPListItemVersionCollection Versions { get { return new SPListItemVersionCollection(this); } }
+        public SPListItemVersionCollection Versions
+        {
+            get
+            {
+                if (Web.Disposed)
+                    throw new InvalidOperationException("The web of this item has been disposed.");
+                return new SPListItemVersionCollection(this);
+            }
+        }
 
         public SPAttachmentCollection Attachments { get { return new SPAttachmentCollection(this); } }
 

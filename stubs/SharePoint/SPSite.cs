@@ -313,9 +313,12 @@ namespace Microsoft.SharePoint
             return new SPFolder(this, SPAddress.ServerRelative(web.E, strUrl));
         }
 
+        /// <summary>Set by Dispose: what is read afresh through a disposed web (an item's versions) fails.</summary>
+        internal bool Disposed { get; private set; }
+
         public void Close() { }
 
-        public void Dispose() { }
+        public void Dispose() { Disposed = true; }
     }
 
     /// <summary>The web's property bag: keys kept in lower case, Update writes the entries changed since read.</summary>
