@@ -116,6 +116,13 @@ namespace BELRELIO.PowerForms
 
         private void bt_OK_Click(object sender, RoutedEventArgs e)
         {
+            // "[ERROR]" is the marker compared against NewListName and NewViewName. In ID mode, a
+            // single unresolved row stops the whole save before any row is written back.
+            if (!chk_StoreNames.IsChecked.Value && MigItems.Any(item => item.NewListName == "[ERROR]" || item.NewViewName == "[ERROR]"))
+            {
+                Controls.DialogWindow.ShowErrorMessageBox("Unresolved lists/views found. Select the 'Export Names' option if the target servers are not accessible.", "", Localizer.Instance.GetTranslation("Generic_Error"), false);
+                return;
+            }
             foreach (var item in MigItems)
             {
                 if (item.Type == "Lookup")
@@ -132,17 +139,6 @@ namespace BELRELIO.PowerForms
                     }
                     else
                     {
-                        // "[ERROR]" is the marker compared against NewListName and NewViewName. In
-                        // ID mode, a single unresolved lookup stops the whole save.
-                        if (item.NewListName == "[ERROR]" || item.NewViewName == "[ERROR]")
-                        {
-                            // Items earlier in the list have already been written back to the
-                            // template when this returns, and OKClicked is not raised, so the
-                            // dialog stays open.
-                            Controls.DialogWindow.ShowErrorMessageBox("Unresolved lists/views found. Select the 'Export Names' option if the target servers are not accessible.", "", Localizer.Instance.GetTranslation("Generic_Error"), false);
-                            return;
-                        }
-
                         f.Lookup_ListId = item.NewListId;
                         f.Lookup_Url = item.NewUrl;
                         f.Lookup_ViewId = item.NewViewId;
@@ -160,12 +156,6 @@ namespace BELRELIO.PowerForms
                     }
                     else
                     {
-                        if (item.NewListName == "[ERROR]" || item.NewViewName == "[ERROR]")
-                        {
-                            Controls.DialogWindow.ShowErrorMessageBox("Unresolved lists/views found. Select the 'Export Names' option if the target servers are not accessible.", "", Localizer.Instance.GetTranslation("Generic_Error"), false);
-                            return;
-                        }
-
                         lq.ListId = item.NewListId;
                         lq.Url = item.NewUrl;
                         lq.ViewId = item.NewViewId;
