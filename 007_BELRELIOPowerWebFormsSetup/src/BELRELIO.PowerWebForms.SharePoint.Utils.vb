@@ -487,10 +487,10 @@ Optional ByVal EncloseInSingleQuotes As Boolean = False, Optional ByVal EscapeFo
           End If
         End If
 
-        ' The value keeps only the element's own tag and attributes, because each child gets its
-        ' own modification in the recursion below. For example, <add key='a'><x/></add> becomes
-        ' <add key='a'></add>.
-        [mod].Value = If(String.IsNullOrEmpty(node.InnerXml), node.OuterXml, node.OuterXml.Replace(node.InnerXml, ""))
+        ' The value keeps only the element's own tag and attributes, because each child element gets
+        ' its own modification in the recursion below. For example, <add key='a'><x/></add> becomes
+        ' <add key='a'></add>. An element without child elements keeps its text.
+        [mod].Value = If(node.SelectSingleNode("*") Is Nothing, node.OuterXml, node.OuterXml.Replace(node.InnerXml, ""))
         [mod].Type = SPWebConfigModification.SPWebConfigModificationType.EnsureChildNode
       End If
 
@@ -502,7 +502,7 @@ Optional ByVal EncloseInSingleQuotes As Boolean = False, Optional ByVal EscapeFo
 
       If (node.HasChildNodes) Then
         For Each child As XmlNode In node.ChildNodes
-          If child.NodeType <> XmlNodeType.Comment Then
+          If child.NodeType = XmlNodeType.Element Then
             AddChildren(collection, child, [mod])
           End If
         Next
